@@ -1,0 +1,66 @@
+Public Class colElementTypes
+    Implements System.Collections.IEnumerable
+
+    Dim mCol As New Collection
+''' <summary>
+''' There is no error handler here. A duplicate ID raises to the caller, and the new ElementType is
+''' not kept.
+''' </summary>
+Public Function Add(ByRef ID As String) As ElementType
+    ' create a new object
+    Dim objNewMember As ElementType
+    objNewMember = New ElementType
+
+
+    ' set the properties passed into the method
+
+    objNewMember.ID = ID
+    mCol.Add(objNewMember, ID)
+
+    'return the object created
+    Add = objNewMember
+
+End Function
+''' <summary>
+''' A number selects by position from 1, a string selects by ID. A missing entry raises.
+''' </summary>
+Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As ElementType
+    Get
+        'used when referencing an element in the collection
+        'vntIndexKey contains either the Index or Key to the collection,
+        'this is why it is declared as a Variant
+        'Syntax: Set foo = x.Item(xyz) or Set foo = x.Item(5)
+        Item = mCol(vntIndexKey)
+    End Get
+End Property
+
+Public ReadOnly Property Count() As Integer
+    Get
+        'used when retrieving the number of elements in the
+        'collection. Syntax: Debug.Print x.Count
+        Count = mCol.Count
+    End Get
+End Property
+
+Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+    
+Try
+    Return mCol.GetEnumerator
+Catch ex As Exception
+EH.colMsg.Add("*Exception in colElementTypes:GetEnumerator " & ex.Message)
+
+End Try
+
+End Function
+
+Public Sub Remove(ByRef vntIndexKey As Object)
+    'used when removing an element from the collection
+    'vntIndexKey contains either the Index or Key, which is why
+    'it is declared As a Variant
+    'Syntax: x.Remove(xyz)
+
+    mCol.Remove(vntIndexKey)
+
+
+End Sub
+End Class
