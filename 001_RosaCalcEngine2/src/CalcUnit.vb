@@ -43,7 +43,7 @@ End Property
 ''' Slots 1 to 10 hold loop start values in descending order. Indices outside that range read as 0,
 ''' and so do unused slots.
 ''' </summary>
-Public Property BeginLoop(ByVal idx As Short) As Short
+Default Public Property BeginLoop(ByVal idx As Short) As Short
     Get
         If idx > 0 And idx < 11 Then
             BeginLoop = CShort(mvarBeginLoopCol(idx))

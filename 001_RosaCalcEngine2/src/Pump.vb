@@ -178,6 +178,16 @@ BoostPressure_err:
     End Property
 
     ''' <summary>
+    ''' The boost (added to the stage feed pressure) of the next search step: one read of
+    ''' BoostPressure, so it too must be read exactly once per pass.
+    ''' </summary>
+    Public ReadOnly Property Pressure(ByVal ComplexCalc As Boolean, ByVal dSplitFlow As Double, ByVal sFrom As String) As Double
+        Get
+            Pressure = BoostPressure(ComplexCalc, dSplitFlow, sFrom)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Compares the relative error |S - F| / (S + F) with Tolerance in percent, where F includes
     ''' dCurrentP1S1PermFlow. Example: S 100 and F 99 give 1/199, about 0.5%, which is closed for
     ''' Tolerance 1.

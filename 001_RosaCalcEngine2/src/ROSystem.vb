@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Holds the system streams and lists, and the CalcOrder that DoCalc walks.
 ''' </summary>
-Public Class ROSystem
+Partial Public Class ROSystem
     Private mvarFeed As Stream
     Private mvarPermeate As Stream
     Private mvarConcentrate As Stream
