@@ -255,7 +255,7 @@ MainErr:
 
         If Not EH Is Nothing Then
             Call EH.LogError(Err, "modRosaMain:Main")
-            For i = 0 To EH.colMsg.Count
+            For i = 1 To EH.colMsg.Count
                 sTempCmdLine = EH.colMsg(i)
             Next
         End If

@@ -289,7 +289,7 @@ L1:
 		EH.LogError(Err, "cRosaMain:priCalStream")
 	End Sub
 
-	Friend Sub frdSetCoordinate(ByRef o As Object, ByRef oRect As Rect)
+	Friend Sub frdSetCoordinate(ByRef o As Object, ByRef oRect As cRect)
 		' o is late-bound and needs pos and Coordinate members. A missing member or a failing line
 		' is skipped silently and the remaining lines still run.
 		On Error Resume Next
@@ -355,7 +355,7 @@ L1:
 			dblPassP = (W - dblWatP * 2) / NPASS
 
 			' r starts as the left tank column; tank and softener pos values are fractions of it.
-			Dim r As Rect
+			Dim r As New cRect
 			r.Left_Renamed = 0 : r.Top = 0
 			r.Width = dblWatP : r.Height = H
 
@@ -535,7 +535,7 @@ EndForK2:
 		Dim sngTop As Single
 		Dim sngLeft As Single
 
-		Dim pass_rect As Rect
+		Dim pass_rect As New cRect
 
 		pass_rect.Width = W
 		pass_rect.Left_Renamed = l
@@ -1899,15 +1899,5 @@ L0:
 		PowerUnit = 21
 		SpecificEnergyUnit = 22
 	End Enum
-
-	''' <summary>
-	''' Left_Renamed holds the left edge.
-	''' </summary>
-	Public Structure Rect
-		Dim Left_Renamed As Single
-		Dim Width As Single
-		Dim Top As Single
-		Dim Height As Single
-	End Structure
 
 End Class

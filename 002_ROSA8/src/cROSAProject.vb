@@ -168,6 +168,11 @@ EarlyNoMatch:
             Cases = mvarCase.Item(sKey)
         End Get
     End Property
+    Public ReadOnly Property Item(ByVal sKey As String) As cROSAProjItem
+        Get
+            Item = Cases(sKey)
+        End Get
+    End Property
     ''' <summary>
     ''' Count equals the highest case number only while the keys run from 1 to Count without gaps.
     ''' RemoveCase and ReorderCases restore that numbering, and Add callers must keep it.

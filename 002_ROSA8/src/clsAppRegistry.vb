@@ -142,9 +142,9 @@ Public Class clsAppRegistry
         'get shorten version of registry value
         Dim strWelcomeState As String = GetSetting(RosaMain.sRegKey, "UserInfo", "ShowWelcome", "1")
 
-        ' A missing key defaults to "1", so the welcome screen shows. Any value other than "1"
-        ' hides it.
-        If strWelcomeState = "1" Then
+        ' A missing key defaults to "1", so the welcome screen shows. The Help menu stores
+        ' "True" or "False"; any value other than "1" or "True" hides it.
+        If strWelcomeState = "1" Or strWelcomeState = "True" Then
             RosaMain.bShowWelcome = True
         End If
 
@@ -178,8 +178,8 @@ Public Class clsAppRegistry
         'get shorten version of registry value
         Dim strEvaMsgState As String = GetSetting(RosaMain.sRegKey, "UserInfo", "ShowEvaMsg", "1")
 
-        ' Same rule as ShowWelcome: a missing key means show, and only "1" counts as show.
-        If strEvaMsgState = "1" Then
+        ' Same rule as ShowWelcome: a missing key means show, and "1" or "True" counts as show.
+        If strEvaMsgState = "1" Or strEvaMsgState = "True" Then
             isTrue = True
         End If
 

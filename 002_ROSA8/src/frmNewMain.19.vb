@@ -25,6 +25,7 @@ Partial Public Class frmNewMain
         Concentrate = 0
         feed = 1
         Recovery = 2
+        Total = 4
     End Enum
     Private Enum m_Blend As Integer
         Disable = 0

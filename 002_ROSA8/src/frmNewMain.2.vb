@@ -235,7 +235,7 @@ Err_Handler:
         Exit Sub
 Err_Handler:
         EH.LogError(Err, "frmNewMain_Load")
-        For iLoop = 0 To EH.colMsg.Count
+        For iLoop = 1 To EH.colMsg.Count
             sErr = EH.colMsg.Item(iLoop)
         Next
         MessageBox.Show(sErr, "Startup Error in frmMain", MessageBoxButtons.OK, MessageBoxIcon.Stop)

@@ -346,7 +346,7 @@ ErrorHandler:
     Private Sub mnuBatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBatch.Click
 
         ' Cases are keyed by their number as a string, e.g. case 2 is oProject("2").
-        Dim objBatchInput As frmBatchInput = New frmBatchInput(oProject(CStr(Me.cState.nCurrentCase)))
+        Dim objBatchInput As frmBatchInput = New frmBatchInput(oProject(CStr(cState.nCurrentCase)))
         objBatchInput.ShowDialog()
 
         ' The status line reflects the batch flag as it stands after the dialog closes.
@@ -708,7 +708,7 @@ ErrorHandler:
         strMsg &= "Check this box to specify a different type of element from the previous stage."
         strMsg &= vbCrLf
         ' The current case's pressure drop is shown with two decimals, e.g. 0.3 appears as "0.30".
-        strMsg &= "ROSA will not assume the " & oProject(CStr(Me.cState.nCurrentCase)).PressureDrop.Value.ToString("0.00") & " pressure drop in advance of this stage."
+        strMsg &= "ROSA will not assume the " & oProject(CStr(cState.nCurrentCase)).PressureDrop.Value.ToString("0.00") & " pressure drop in advance of this stage."
 
         If CultureInfo.CurrentCulture.Name = "zh-CN" Then
 

@@ -257,6 +257,6 @@ Partial Public Class frmNewMain
 	Private dRestoreOriginalP2Recovery As Double
 	Private dRestoreOriginalP2PermFlux As Double
 
-	Private ttBlendMsg As ToolTip
+	Private ttBlendMsg As New ToolTip
 	Private bInvalidFolder As Boolean
 End Class

@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports ROSA8.RosaMain
+Imports ROSA8.clsAppRegistry
 
 Public Class frmPreferences
 

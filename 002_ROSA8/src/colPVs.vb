@@ -1,0 +1,31 @@
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' The pressure vessels of a stage (cStage.PressureVessels).
+''' Reached by position from 1 or by key; an empty key adds without a key.
+''' PVs hands out a new empty cPV.
+''' </summary>
+Public Class colPVs
+    Private mCol As New Collection
+
+    Public Sub Add(ByVal objNewMember As cPV, ByVal sKey As String)
+        If Len(sKey) = 0 Then
+            mCol.Add(objNewMember)
+        Else
+            mCol.Add(objNewMember, sKey)
+        End If
+    End Sub
+
+    Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As cPV
+        Get
+            Item = mCol.Item(vntIndexKey)
+        End Get
+    End Property
+
+    Public ReadOnly Property PVs() As cPV
+        Get
+            PVs = New cPV
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,40 @@
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' The stages of a pass (cSystemPass.Stages), keyed by stage number as text.
+''' Reached by position from 1 or by key; an empty key adds without a key.
+''' </summary>
+Public Class colStages
+    Implements System.Collections.IEnumerable
+
+    Private mCol As New Collection
+
+    Public Sub Add(ByVal objNewMember As cStage, ByVal sKey As String)
+        If Len(sKey) = 0 Then
+            mCol.Add(objNewMember)
+        Else
+            mCol.Add(objNewMember, sKey)
+        End If
+    End Sub
+
+    Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As cStage
+        Get
+            Item = mCol.Item(vntIndexKey)
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Short
+        Get
+            Count = mCol.Count
+        End Get
+    End Property
+
+    Public Sub Remove(ByVal vntIndexKey As Object)
+        mCol.Remove(vntIndexKey)
+    End Sub
+
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+        Return mCol.GetEnumerator
+    End Function
+
+End Class

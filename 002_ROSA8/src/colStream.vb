@@ -1,0 +1,47 @@
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' A list of waters, e.g. the feeds of a case (cROSAProjItem.WaterFeeds).
+''' Reached by position from 1 or by key; an empty key adds without a key.
+''' Stream hands out a new empty cWater.
+''' </summary>
+Public Class colStream
+    Implements System.Collections.IEnumerable
+
+    Private mCol As New Collection
+
+    Public Sub Add(ByVal objNewMember As cWater, ByVal sKey As String)
+        If Len(sKey) = 0 Then
+            mCol.Add(objNewMember)
+        Else
+            mCol.Add(objNewMember, sKey)
+        End If
+    End Sub
+
+    Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As cWater
+        Get
+            Item = mCol.Item(vntIndexKey)
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            Count = mCol.Count
+        End Get
+    End Property
+
+    Public ReadOnly Property Stream() As cWater
+        Get
+            Stream = New cWater("colStream:Stream")
+        End Get
+    End Property
+
+    Public Sub Remove(ByVal vntIndexKey As Object)
+        mCol.Remove(vntIndexKey)
+    End Sub
+
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+        Return mCol.GetEnumerator
+    End Function
+
+End Class

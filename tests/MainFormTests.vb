@@ -1,0 +1,134 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ROSA8
+
+''' <summary>
+''' The main window as the program makes it: New frmNewMain, then Show, whose Load runs
+''' RosaMain.Main. Main reads ROSACFG.ROSADB, urls.xml and the .xdr schemas from
+''' Application.StartupPath, which under the test runner is the test host's folder, not the test
+''' output folder: files missing there are copied from the output folder for the test and removed
+''' after it, with the log the program writes there. Message boxes raised on the way (the expiry
+''' notice of the shipped data) are closed as a user would close them.
+''' </summary>
+<Collection("RosaMain")>
+Public Class MainFormTests
+    Implements IDisposable
+
+    Private ReadOnly f As frmNewMain
+    Private ReadOnly tClose As New Timer With {.Interval = 100}
+    Private ReadOnly sCopied As New List(Of String)
+
+    Public Sub New()
+        Dim sOutDir As String = AppDomain.CurrentDomain.BaseDirectory
+        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSA.log"}
+            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
+            If Not File.Exists(sTarget) Then
+                ' the program writes its log there itself
+                If sName <> "ROSA.log" Then File.Copy(Path.Combine(sOutDir, sName), sTarget)
+                sCopied.Add(sTarget)
+            End If
+        Next
+        clsAppRegistry.SetShowWelcome("False")
+        AddHandler tClose.Tick, Sub()
+                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If TypeOf o IsNot frmNewMain Then o.Close()
+                                    Next
+                                End Sub
+        tClose.Start()
+        f = New frmNewMain
+        f.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        cState.bHasChanged = False
+        f.Close()
+        f.Dispose()
+        tClose.Stop()
+        For Each sFile As String In sCopied
+            File.Delete(sFile)
+        Next
+    End Sub
+
+    Private Function CallForm(ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(frmNewMain).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
+    End Function
+
+    Private Function CurrentCase() As cROSAProjItem
+        Dim oProject As cROSAProject = CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
+        Return oProject.Item(CStr(cState.nCurrentCase))
+    End Function
+
+    <Fact>
+    Public Sub AddedCaseKeepsItsOwnValuesAndDeleteLeavesOneCase()
+        f.txtPD.Text = "3"
+        CallForm("UpdatePressureDrop")
+
+        f.btnAddCase.PerformClick()
+        Assert.Equal(2, f.cboCase.Items.Count)
+        Assert.Equal("Case 2 of 2", f.ToolStripStatusLabel4.Text)
+        Assert.True(f.CaseBar.Visible)
+        Assert.Equal("3.000", f.txtPD.Text)
+
+        ' case 2 gets its own drop and note; case 1 keeps its values
+        f.txtPD.Text = "7.5"
+        CallForm("UpdatePressureDrop")
+        f.txtDesignNotes.Text = "second"
+
+        f.cboCase.SelectedIndex = 0
+        Assert.Equal("Case 1 of 2", f.ToolStripStatusLabel4.Text)
+        Assert.Equal("3.000", f.txtPD.Text)
+        Assert.Equal("", f.txtDesignNotes.Text)
+
+        f.rbCase2.PerformClick()
+        Assert.Equal(2, cState.nCurrentCase)
+        Assert.Equal("7.500", f.txtPD.Text)
+        Assert.Equal("second", f.txtDesignNotes.Text)
+
+        f.btnDeleteCase.PerformClick()
+        Assert.Equal(1, f.cboCase.Items.Count)
+        Assert.Equal("Case 1 of 1", f.ToolStripStatusLabel4.Text)
+        Assert.Equal("3.000", f.txtPD.Text)
+        Assert.False(f.CaseBar.Visible)
+
+        ' the only case is kept
+        f.btnDeleteCase.PerformClick()
+        Assert.Equal(1, f.cboCase.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub UnitSetChangeConvertsTheFeedFlowShown()
+        f.cboUnits.SelectedIndex = 0
+        Dim dGpm As Double = CurrentCase().WaterFed.Flow.Value
+        Assert.Equal(RosaMain.getFormatedNum(dGpm), f.txtFeedFlow.Text)
+
+        ' unit set 3 gives m³/h: 1 gpm is 0.2271247 m³/h
+        f.cboUnits.SelectedIndex = 2
+        Assert.Equal(dGpm * 0.2271247, CurrentCase().WaterFed.Flow.Value, 6)
+        Assert.Equal(RosaMain.getFormatedNum(dGpm * 0.2271247), f.txtFeedFlow.Text)
+        Assert.Equal("m³/h", f.lblFeedFlowUnit.Text)
+        Assert.Equal(RosaMain.getFormatedNum(CurrentCase().RO_System.Passes.Item(1).feed_stream.Flow.Value), f.txtConfigFeedFlow.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PassRecycleIsAtMostTheLastPassConcentrate()
+        Assert.Equal(0.0, CDbl(CallForm("CalcRecircleFlow")))
+
+        f.rb2Pass.PerformClick()
+        Assert.Equal(2, CurrentCase().RO_System.Passes.Count)
+        With CurrentCase().RO_System.Passes.Item(2)
+            .feed_stream.Flow.Value = 50
+            .permeate_stream.Flow.Value = 40
+        End With
+        Assert.Equal(10.0, CDbl(CallForm("CalcRecircleFlow")), 9)
+
+        ' an entry above the most is replaced by it
+        cState.nCurrentPass = 1
+        f.txtPass2ConcFlow.Text = "12"
+        CallForm("UpdateRecirc2")
+        Assert.Equal(10.0, CurrentCase().RO_System.Passes.Item(1).SideStream, 9)
+        Assert.Equal(2, CurrentCase().RO_System.Passes.Item(1).RecircOption)
+        Assert.Equal(RosaMain.getFormatedNum(10), f.txtPass2ConcFlow.Text)
+    End Sub
+
+End Class
