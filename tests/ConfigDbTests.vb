@@ -10,7 +10,9 @@ Imports ROSA8
 <Collection("RosaMain")>
 Public Class ConfigDbTests
 
-    Private Shared ReadOnly DbPath As String = Path.Combine(Path.GetDirectoryName(GetType(cState).Assembly.Location), "ROSACFG.ROSADB")
+    ' The build copies ROSA8.exe's data files into this test's output folder (the assemblies themselves
+    ' run from a shadow copy, so their Location holds no data files).
+    Private Shared ReadOnly DbPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ROSACFG.ROSADB")
 
     Public Sub New()
         cState.bReadOnly = True

@@ -11,7 +11,7 @@ Public Class TypesTests
 
     ' the pass concentrate node (ROSAruntime.PASS_CONCENTRATE_OUTPUT, a Friend constant)
     Private Const PASS_CONCENTRATE_OUTPUT As Short = 121
-    Private Shared ReadOnly DbPath As String = Path.Combine(Path.GetDirectoryName(GetType(cState).Assembly.Location), "ROSACFG.ROSADB")
+    Private Shared ReadOnly DbPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ROSACFG.ROSADB")
 
     Public Sub New()
         cState.bReadOnly = True
@@ -24,14 +24,18 @@ Public Class TypesTests
         Dim oPass As New cSystemPass
         Dim sProd As String = RosaMain.goElementProd(1).RName
 
-        Assert.Equal("", RosaMain.AddStage2Pass(oPass, sProd))
-        Assert.Equal("", RosaMain.AddStage2Pass(oPass, sProd))
+        ' success returns no text
+        Assert.Null(RosaMain.AddStage2Pass(oPass, sProd))
+        Assert.Null(RosaMain.AddStage2Pass(oPass, sProd))
 
         ' stages are keyed by their number; the second is fed by the first one's concentrate
         Assert.Equal(2, oPass.Stages.Count)
         Assert.Equal(2, oPass.Stages.Item("2").ID)
         Assert.Equal(CShort(enumFlowSource.FW_StageConcentrate), oPass.Stages(2).Feed_source_type)
         Assert.Equal(sProd, oPass.Stages(1).PressureVessels(1).Elements(1).ProdName)
+        ' the new stage starts as a copy of the last one, its own vessel "1" being copied onto
+        Assert.Equal(1, oPass.Stages(2).Num_PVs)
+        Assert.Equal(1, oPass.Stages(2).PressureVessels.Item("1").Elements.Count)
         Dim sNames As String = ""
         For Each oStage As cStage In oPass.Stages
             sNames &= oStage.Stage_Name & ";"
@@ -43,7 +47,7 @@ Public Class TypesTests
         oPass.Stages(1).Concentrate_Destination_Idx = 2
         oPass.Stages(2).Concentrate_destination_type = PASS_CONCENTRATE_OUTPUT
         Assert.Equal("Only the last stage can be removed from this form.", RosaMain.RmStageinPass(oPass, 1))
-        Assert.Equal("", RosaMain.RmStageinPass(oPass, 2))
+        Assert.Null(RosaMain.RmStageinPass(oPass, 2))
         Assert.Equal(1, oPass.Stages.Count)
         Assert.Equal(PASS_CONCENTRATE_OUTPUT, oPass.Stages(1).Concentrate_destination_type)
     End Sub

@@ -9,7 +9,8 @@ Imports ROSA8
 <Collection("RosaMain")>
 Public Class WaterTests
 
-    Private Shared ReadOnly DbPath As String = Path.Combine(Path.GetDirectoryName(GetType(cState).Assembly.Location), "ROSACFG.ROSADB")
+    ' from the test folder: the assemblies run from a shadow copy that holds no data files
+    Private Shared ReadOnly DbPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ROSACFG.ROSADB")
 
     Public Sub New()
         cState.bReadOnly = True

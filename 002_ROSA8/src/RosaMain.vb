@@ -575,8 +575,6 @@ ErrHandler:
         goRosa.GetWaterImpurityDataXML(newStage.permeate_stream, goConfigDB)
         goRosa.GetWaterImpurityDataXML(newStage.feed_stream, goConfigDB)
 
-        'Add the pressure vessel to the new stage
-        newStage.PressureVessels.Add(newPV, "1")
         'Group stages into a collection object
         iNumStages = oPass.Stages.Count
         ' A stage after the first starts as a copy of the last stage through CpStages; its ID,
@@ -597,6 +595,8 @@ ErrHandler:
             newStage.Feed_source_type = 202
             newStage.Feed_source_Idx = oPass.Stages.Item(iNumStages).ID
         Else
+            'Add the pressure vessel to the new stage (CpStages adds the copied one above)
+            newStage.PressureVessels.Add(newPV, "1")
             ' Only the first stage sets the PV ID, PV name and Num_PVs here.
             newStage.ID = 1
             newStage.Stage_Name = "Stage " & CStr(CDbl(newStage.ID))

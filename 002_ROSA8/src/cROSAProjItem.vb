@@ -773,7 +773,9 @@ eh:
         oTarget.Pressure.Unit = oSrc.Pressure.Unit
         oTarget.Pressure.Unit_Index = oSrc.Pressure.Unit_Index
 
-        ' Saturation entries are appended without first clearing the target's list.
+        For i = oTarget.SaturatedChems.Count To 1 Step -1
+            oTarget.SaturatedChems.Remove(i)
+        Next i
         For i = 1 To oSrc.SaturatedChems.Count
             o = oSrc.SaturatedChems(i)
             oTarget.SaturatedChems.Add(o, CStr(i), "cRosaProjItem:CpWaterData")

@@ -2,7 +2,8 @@ Option Strict Off
 Option Explicit On
 ''' <summary>
 ''' A list of waters, e.g. the feeds of a case (cROSAProjItem.WaterFeeds).
-''' Reached by position from 1 or by key; an empty key adds without a key.
+''' Reached by position from 1 or by key; an empty key adds without a key. A failed Add (a key
+''' already there) is noted in EH.colMsg and leaves the collection as it was.
 ''' Stream hands out a new empty cWater.
 ''' </summary>
 Public Class colStream
@@ -11,11 +12,15 @@ Public Class colStream
     Private mCol As New Collection
 
     Public Sub Add(ByVal objNewMember As cWater, ByVal sKey As String)
+        On Error GoTo lb
         If Len(sKey) = 0 Then
             mCol.Add(objNewMember)
         Else
             mCol.Add(objNewMember, sKey)
         End If
+        Exit Sub
+lb:
+        EH.colMsg.Add("colStream:Add: " & Err.Description)
     End Sub
 
     Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As cWater

@@ -2,7 +2,8 @@ Option Strict Off
 Option Explicit On
 ''' <summary>
 ''' The passes of a system (cROSASys.Passes).
-''' Reached by position from 1 or by key; an empty key adds without a key.
+''' Reached by position from 1 or by key; an empty key adds without a key. A failed Add (a key
+''' already there) is noted in EH.colMsg and leaves the collection as it was.
 ''' </summary>
 Public Class colSysPasses
     Implements System.Collections.IEnumerable
@@ -10,11 +11,15 @@ Public Class colSysPasses
     Private mCol As New Collection
 
     Public Sub Add(ByVal objNewMember As cSystemPass, ByVal sKey As String)
+        On Error GoTo lb
         If Len(sKey) = 0 Then
             mCol.Add(objNewMember)
         Else
             mCol.Add(objNewMember, sKey)
         End If
+        Exit Sub
+lb:
+        EH.colMsg.Add("colSysPasses:Add: " & Err.Description)
     End Sub
 
     Public Default ReadOnly Property Item(ByVal vntIndexKey As Object) As cSystemPass

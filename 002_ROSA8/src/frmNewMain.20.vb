@@ -328,8 +328,9 @@ ErrHandler:
 
             Select Case .ScalingType
                 Case 1
-                    ' The adjusted pH is worked out only once a target pH has been entered.
-                    If IsNumeric(txtScalePh.Text) Then CalcScalePh()
+                    ' Until a target pH is entered, the adjusted feed is worked out at its own pH.
+                    If Not IsNumeric(txtScalePh.Text) Then txtScalePh.Text = Format(.Fed_Adjusted.pH, "0.0#")
+                    CalcScalePh()
                 Case 2
                     If ChkScaleSoftening() = "" Then CalScaleSoftening()
                 Case Else
