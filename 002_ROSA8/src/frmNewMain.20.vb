@@ -474,7 +474,7 @@ ErrHandler:
     ''' The concentrate is feed minus permeate. The pass flux is then worked out again;
     ''' bCalcArea also works the membrane area out again first (CalcPassFlux).
     ''' </summary>
-    Private Sub ModifyPassFlow(ByVal iOpt As m_PassOpt, ByRef oPass As cSystemPass, ByVal dblValue As Double, ByVal sFrom As String, ByVal bCalcArea As Boolean)
+    Private Sub ModifyPassFlow(ByVal iOpt As m_PassOpt, ByVal oPass As cSystemPass, ByVal dblValue As Double, ByVal sFrom As String, ByVal bCalcArea As Boolean)
         On Error GoTo ErrHandler
 
         With oPass
