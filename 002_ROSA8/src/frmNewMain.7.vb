@@ -39,7 +39,7 @@ Partial Public Class frmNewMain
             Dim strProjectFolder As String = odoFileDialog.FileName
 
             'strip out folder name, make input folder the same
-            nIndex = strProjectFolder.LastIndexOf("\")
+            nIndex = strProjectFolder.LastIndexOfAny("\/".ToCharArray())
             ' The folder is kept without its trailing backslash, e.g. "C:\Data\Plant A.rosa" gives
             ' "C:\Data"; both target folders follow the opened file.
             strProjectFolder = strProjectFolder.Substring(0, nIndex)
@@ -236,7 +236,7 @@ ErrorHandler:
             ' Example: "C:\Data\Plant A.rosa" has its last backslash at 7, giving folder
             ' "C:\Data"; the name that follows is "Plant A.rosa", and cutting at its last dot
             ' gives "Plant A".
-            nIndex = odoSave.FileName.LastIndexOf("\")
+            nIndex = odoSave.FileName.LastIndexOfAny("\/".ToCharArray())
             strFilePath = odoSave.FileName.Substring(0, nIndex)
             cState.sCurrentTargetInputFolder = strFilePath
             ' The input folder always follows the saved file; the output folder follows only when
