@@ -60,6 +60,15 @@ Public Class MainFormTests
     End Function
 
     <Fact>
+    Public Sub StartLoadsTheDatabaseAndReachesReady()
+        Assert.True(CBool(GetType(frmNewMain).GetField("bFormLoaded", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+        Assert.Equal(0, RosaMain.EH.colMsg.Count)
+        Assert.Equal("Ready...", f.ToolStripStatusLabel3.Text)
+        Assert.True(f.cboWater.Items.Count > 1)
+        Assert.True(f.cboElements.Items.Count > 0)
+    End Sub
+
+    <Fact>
     Public Sub AddedCaseKeepsItsOwnValuesAndDeleteLeavesOneCase()
         f.txtPD.Text = "3"
         CallForm("UpdatePressureDrop")
