@@ -181,6 +181,9 @@ ErrHandler:
         ElseIf intNum > intPassCount Then
 
             sModel = Trim(cboElements.Text)
+            ' A new water type empties the element list's selection until the Configuration tab shows a
+            ' stage; the new pass then takes the last pass's element, and with it its fouling factor.
+            If sModel = "" Then sModel = oProject(cState.nCurrentCase).RO_System.Passes.Item(intPassCount).Stages.Item(1).PressureVessels.Item(1).Elements.Item(1).ProdName
 
             If oProject(cState.nCurrentCase).RO_System.bBlendPermeate = True Then
                 chkBlendPerm.Checked = False

@@ -259,6 +259,9 @@ ErrorHandler:
                 ' This confirmation is always in English, whatever the culture.
                 MessageBox.Show(oProject.Proj_Name & " has been saved.", "Rosa File Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 cState.bHasChanged = False
+                ' Save writes to the file saved last.
+                cState.sCurrentFileName = odoSave.FileName
+                oProject.bHasBeenSaved = True
                 Call UpdateTitleBar(oProject.Proj_Name)
 
                 txtProjectName.Text = oProject.Proj_Name

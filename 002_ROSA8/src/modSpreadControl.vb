@@ -818,12 +818,12 @@ Module modSpreadControl
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Red
             ' The brine recovery credit reads efficiency B$18 and recovery B$17, with row-absolute
             ' references. Only the final divisor differs between the US and metric versions.
-            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "137.5*B$18*(1-B$17)/9.510198"
+            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "137.5*B$18*(1-B$17/100)/9.510198"
         Else
             fpSpread1.Sheets(0).Cells(nRow, nCol).Text = fpSpread1.Sheets(0).Cells(nRow, nCol).Text & " (kWh/m³)"
             fpSpread1.Sheets(0).Cells(nRow, nCol).ForeColor = Color.Blue
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Blue
-            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "137.5*B$18*(1-B$17)/35.9"
+            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "137.5*B$18*(1-B$17/100)/35.9"
         End If
         fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.White
@@ -1084,7 +1084,7 @@ Module modSpreadControl
         fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.White
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = CurrType
-        fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B26+B44"
+        fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B27+B45"
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = CurrType
 
         nRow = 48
@@ -1724,12 +1724,12 @@ Module modSpreadControl
                 fpSpread1.Sheets(0).Cells(nRow, nCol).Text = fpSpread1.Sheets(0).Cells(nRow, nCol).Text & " ($/kgal)"
                 fpSpread1.Sheets(0).Cells(nRow, nCol).ForeColor = Color.Red
                 fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Red
-                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B83*1000/B45/(60*24*365*B49)"
+                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B83*1000/B52/(60*24*365*B9)"
             Else
                 fpSpread1.Sheets(0).Cells(nRow, nCol).Text = fpSpread1.Sheets(0).Cells(nRow, nCol).Text & " ($/m³)"
                 fpSpread1.Sheets(0).Cells(nRow, nCol).ForeColor = Color.Blue
                 fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Blue
-                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B83/B45/(24*365*B49)"
+                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B83/B52/(24*365*B9)"
             End If
             fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.White

@@ -1,0 +1,136 @@
+Imports System.Data
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports ROSA8
+
+''' <summary>
+''' Design rules checked through a projection run as a user runs it, the way RunTests does it: a
+''' stage recycle still balances the raw feed against permeate and concentrate, and a second pass
+''' added before the Configuration tab was ever shown carries its element's fouling factor.
+''' </summary>
+<Collection("RosaMain")>
+Public Class DesignTests
+    Implements IDisposable
+
+    Private ReadOnly f As frmNewMain
+    Private ReadOnly tClose As New Timer With {.Interval = 100}
+    Private ReadOnly sCopied As New List(Of String)
+    Private ReadOnly sCaptions As New List(Of String)
+    Private ReadOnly sOutDir As String = Path.Combine(Path.GetTempPath(), "DesignTests" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSADetailedEN.xslt", "ROSAOverviewEN.xslt", "ROSA.log", "CalcEngine.Log"}
+            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
+            If Not File.Exists(sTarget) Then
+                ' the program and the engine write their logs there themselves
+                If Not sName.EndsWith(".log", StringComparison.OrdinalIgnoreCase) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), sTarget)
+                sCopied.Add(sTarget)
+            End If
+        Next
+        clsAppRegistry.SetShowWelcome("False")
+        AddHandler tClose.Tick, Sub()
+                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If TypeOf o IsNot frmNewMain AndAlso TypeOf o IsNot frmReport Then
+                                            sCaptions.Add(o.Text)
+                                            o.Close()
+                                        End If
+                                    Next
+                                End Sub
+        tClose.Start()
+        f = New frmNewMain
+        f.Show()
+        Application.DoEvents()
+        ' reports go to a folder of the test's own
+        Directory.CreateDirectory(sOutDir)
+        cState.bSaveOutputFilesInDefaultFolder = True
+        cState.sDefaultFolder = sOutDir
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        cState.bHasChanged = False
+        For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+            o.Close()
+            o.Dispose()
+        Next
+        tClose.Stop()
+        For Each sFile As String In sCopied
+            File.Delete(sFile)
+        Next
+        Directory.Delete(sOutDir, True)
+    End Sub
+
+    Private Function CallForm(ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(frmNewMain).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
+    End Function
+
+    Private Function CurrentCase() As cROSAProjItem
+        Dim oProject As cROSAProject = CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
+        Return oProject.Item(CStr(cState.nCurrentCase))
+    End Function
+
+    Private Sub ClickTab(ByVal nTab As Integer)
+        f.TabControl1.SelectedIndex = nTab
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.TabControl1, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Water type 1 and a brackish feed typed into the ion grid of the Feedwater tab.</summary>
+    Private Sub EnterFeed()
+        f.cboWater.SelectedIndex = 1
+        f.chkEnterSolutes.Checked = True
+        Dim oFeed As cWater = CurrentCase().WaterFeeds(1)
+        Dim dConc As New Dictionary(Of String, Double) From {{"NA", 605}, {"CL", 900}, {"CA", 80}, {"MG", 30}, {"SO4", 200}, {"HCO3", 200}, {"SIO2", 20}}
+        Dim oIons As clsIonTable = CType(GetType(frmNewMain).GetField("IonT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsIonTable)
+        For Each r As DataRow In oIons.IonTable.Rows
+            For i As Short = 1 To oFeed.Impurities.Count
+                If oFeed.Impurities(i).Component.ID = CInt(r("COL_MAT_ID")) AndAlso dConc.ContainsKey(oFeed.Impurities(i).Component.Short_Name) Then
+                    r("COL_MAT_CONC") = dConc(oFeed.Impurities(i).Component.Short_Name)
+                End If
+            Next
+        Next
+        ' what the grid's AfterColUpdate does for the concentration column
+        CallForm("UpdateFeedTabControls", 3, "DesignTests")
+    End Sub
+
+    Private Function StreamFlow(ByVal sOverview As String, ByVal sName As String, ByVal sId As String) As Double
+        Return CDbl(Regex.Match(sOverview, "<td>" & sName & "</td><td>" & sId & "\W*</td><td class=""n"">([\d.]+)</td>").Groups(1).Value)
+    End Function
+
+    <Fact>
+    Public Sub StageRecycleProjectionClosesItsMassBalance()
+        EnterFeed()
+        ClickTab(3)
+        f.chkRecirc1.Checked = True
+        CallForm("chkRecirc1_Click", f.chkRecirc1, EventArgs.Empty)
+        f.txtPass1ConcFlow.Text = "1"
+        CallForm("UpdateRecirc1")
+
+        ClickTab(4)
+
+        Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
+        Dim s As String = File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html"))
+        Dim dRaw As Double = StreamFlow(s, "Raw water", "1")
+        Assert.Equal(1.0, StreamFlow(s, "Recycle", "4"), 2)
+        ' the stage takes the raw feed plus the recycle; what leaves the system is the raw feed
+        Assert.Equal(dRaw + 1.0, StreamFlow(s, "Feed to stage 1", "3"), 2)
+        Assert.Equal(dRaw, StreamFlow(s, "Concentrate", "6") + StreamFlow(s, "Permeate", "7"), 1)
+    End Sub
+
+    <Fact>
+    Public Sub SecondPassAddedBeforeConfigurationTabKeepsItsElementsFoulingFactor()
+        EnterFeed()
+        f.rb2Pass.PerformClick()
+
+        With CurrentCase().RO_System.Passes(2)
+            Assert.NotEqual("", .Stages(1).PressureVessels(1).Elements(1).ProdName)
+            Assert.True(.fouling_factor > 0)
+            Assert.Equal(.Stages(1).PressureVessels(1).Elements(1).Membrane.fouling_factor, .fouling_factor)
+        End With
+        ClickTab(4)
+        Dim m As MatchCollection = Regex.Matches(File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html")), "Fouling factor</th><td[^>]*>([\d.]+)")
+        Assert.Equal(2, m.Count)
+        Assert.Equal(CurrentCase().RO_System.Passes(2).fouling_factor, CDbl(m(1).Groups(1).Value), 2)
+    End Sub
+
+End Class
