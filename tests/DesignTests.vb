@@ -7,7 +7,8 @@ Imports ROSA8
 ''' <summary>
 ''' Design rules checked through a projection run as a user runs it, the way RunTests does it: a
 ''' stage recycle still balances the raw feed against permeate and concentrate, and a second pass
-''' added before the Configuration tab was ever shown carries its element's fouling factor.
+''' added before the Configuration tab was ever shown carries its element's fouling factor, and a
+''' permeate-split run splits pass 1 permeate as asked and sends the rest to pass 2.
 ''' </summary>
 <Collection("RosaMain")>
 Public Class DesignTests
@@ -131,6 +132,37 @@ Public Class DesignTests
         Dim m As MatchCollection = Regex.Matches(File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html")), "Fouling factor</th><td[^>]*>([\d.]+)")
         Assert.Equal(2, m.Count)
         Assert.Equal(CurrentCase().RO_System.Passes(2).fouling_factor, CDbl(m(1).Groups(1).Value), 2)
+    End Sub
+
+    <Fact>
+    Public Sub PermeateSplitRunSendsTheRestOfPass1PermeateToPass2()
+        EnterFeed()
+        f.rb2Pass.PerformClick()
+        ClickTab(3)
+        cState.nCurrentPass = 1
+        f.txtNumPV.Text = "3"
+        f.txtNumElements.Text = "6"
+        ' what the flow calculator leaves: 20 gpm at 50 % recovery on pass 1, 30 % of its permeate split off
+        With CurrentCase().RO_System.Passes(1)
+            .Recovery = 0.5
+            .PermeateSplitPercent = 0.3
+            .PermeateSplitFlow.Value = 3.0
+            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
+        End With
+        CallForm("ChangePassFlow", 1, 20.0, frmNewMain.m_PassOpt.feed, "DesignTests")
+        cState.bPermeateSplit = True
+
+        ClickTab(4)
+        cState.bPermeateSplit = False
+
+        Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
+        Assert.DoesNotContain("CalcEngine", sCaptions)
+        Dim s As String = File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html"))
+        Dim dPerm1 As Double = StreamFlow(s, "Permeate", "7")
+        Assert.Equal(20.0, StreamFlow(s, "Raw water", "1"), 2)
+        Assert.Equal(20.0, StreamFlow(s, "Concentrate", "5") + dPerm1, 1)
+        Assert.Equal(0.3 * dPerm1, StreamFlow(s, "Permeate split \(front\)", "S"), 1)
+        Assert.Equal(0.7 * dPerm1, StreamFlow(s, "Feed to stage 1", "3A"), 1)
     End Sub
 
 End Class

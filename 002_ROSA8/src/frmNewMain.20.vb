@@ -439,6 +439,8 @@ ErrHandler:
         With oProject.Item(cState.nCurrentCase)
             .RO_System.feed_stream.Flow.Value = dblFeed
             .WaterFed.Flow.Value = dblFeed
+            ' with a scaling option the run feeds the engine from the adjusted feed (clsRunCalcs)
+            .Fed_Adjusted.Flow.Value = dblFeed
             For i = 1 To CShort(.WaterFeeds.Count)
                 .WaterFeeds.Item(i).Flow.Value = dblFeed * .WaterFeeds.Item(i).Feeding_Fraction
             Next
