@@ -5,78 +5,15 @@ Imports ROSA8
 
 ''' <summary>
 ''' The jobs that read a projection's results: the cost analysis (Cost tab, a FarPoint sheet
-''' filled by modSpreadControl) and the batch (sensitivity) runs of the Report tab. Set up as in
-''' RunTests: data files copied into Application.StartupPath, message boxes closed by a timer.
+''' filled by modSpreadControl) and the batch (sensitivity) runs of the Report tab, after the feed
+''' is entered as RunTests enters it.
 ''' </summary>
 <Collection("RosaMain")>
 Public Class CostBatchTests
-    Implements IDisposable
-
-    Private ReadOnly f As frmNewMain
-    Private ReadOnly tClose As New Timer With {.Interval = 100}
-    Private ReadOnly sCopied As New List(Of String)
-    Private ReadOnly sOutDir As String = Path.Combine(Path.GetTempPath(), "CostBatchTests" & Guid.NewGuid().ToString("N"))
+    Inherits MainWindowTest
 
     Public Sub New()
-        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSADetailedEN.xslt", "ROSAOverviewEN.xslt", "ROSA.log", "CalcEngine.Log"}
-            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
-            If Not File.Exists(sTarget) Then
-                If Not sName.EndsWith(".log", StringComparison.OrdinalIgnoreCase) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), sTarget)
-                sCopied.Add(sTarget)
-            End If
-        Next
-        clsAppRegistry.SetShowWelcome("False")
-        AddHandler tClose.Tick, Sub()
-                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        If TypeOf o IsNot frmNewMain AndAlso TypeOf o IsNot frmBatchOutput Then o.Close()
-                                    Next
-                                End Sub
-        tClose.Start()
-        f = New frmNewMain
-        f.Show()
-        Application.DoEvents()
-        Directory.CreateDirectory(sOutDir)
-        cState.bSaveOutputFilesInDefaultFolder = True
-        cState.sDefaultFolder = sOutDir
-        ' water type 1 and a brackish feed in the ion grid, as RunTests enters it
-        f.cboWater.SelectedIndex = 1
-        f.chkEnterSolutes.Checked = True
-        Dim oFeed As cWater = CurrentCase().WaterFeeds(1)
-        Dim dConc As New Dictionary(Of String, Double) From {{"NA", 605}, {"CL", 900}, {"CA", 80}, {"MG", 30}, {"SO4", 200}, {"HCO3", 200}, {"SIO2", 20}}
-        Dim oIons As clsIonTable = CType(GetType(frmNewMain).GetField("IonT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsIonTable)
-        For Each r As DataRow In oIons.IonTable.Rows
-            For i As Short = 1 To oFeed.Impurities.Count
-                If oFeed.Impurities(i).Component.ID = CInt(r("COL_MAT_ID")) AndAlso dConc.ContainsKey(oFeed.Impurities(i).Component.Short_Name) Then
-                    r("COL_MAT_CONC") = dConc(oFeed.Impurities(i).Component.Short_Name)
-                End If
-            Next
-        Next
-        GetType(frmNewMain).GetMethod("UpdateFeedTabControls", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {3, "CostBatchTests"})
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        cState.bHasChanged = False
-        cState.bBatchMode = False
-        For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
-            o.Close()
-            o.Dispose()
-        Next
-        tClose.Stop()
-        For Each sFile As String In sCopied
-            File.Delete(sFile)
-        Next
-        Directory.Delete(sOutDir, True)
-    End Sub
-
-    Private Function CurrentCase() As cROSAProjItem
-        Dim oProject As cROSAProject = CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
-        Return oProject.Item(CStr(cState.nCurrentCase))
-    End Function
-
-    Private Sub ClickTab(ByVal nTab As Integer)
-        f.TabControl1.SelectedIndex = nTab
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.TabControl1, {EventArgs.Empty})
-        Application.DoEvents()
+        EnterFeed()
     End Sub
 
     <Fact>

@@ -3,61 +3,11 @@ Imports System.Windows.Forms
 Imports ROSA8
 
 ''' <summary>
-''' The main window as the program makes it: New frmNewMain, then Show, whose Load runs
-''' RosaMain.Main. Main reads ROSACFG.ROSADB, urls.xml and the .xdr schemas from
-''' Application.StartupPath, which under the test runner is the test host's folder, not the test
-''' output folder: files missing there are copied from the output folder for the test and removed
-''' after it, with the log the program writes there. Message boxes raised on the way (the expiry
-''' notice of the shipped data) are closed as a user would close them.
+''' The main window's start, its cases, its unit sets and its pass recycle.
 ''' </summary>
 <Collection("RosaMain")>
 Public Class MainFormTests
-    Implements IDisposable
-
-    Private ReadOnly f As frmNewMain
-    Private ReadOnly tClose As New Timer With {.Interval = 100}
-    Private ReadOnly sCopied As New List(Of String)
-
-    Public Sub New()
-        Dim sOutDir As String = AppDomain.CurrentDomain.BaseDirectory
-        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSA.log"}
-            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
-            If Not File.Exists(sTarget) Then
-                ' the program writes its log there itself
-                If sName <> "ROSA.log" Then File.Copy(Path.Combine(sOutDir, sName), sTarget)
-                sCopied.Add(sTarget)
-            End If
-        Next
-        clsAppRegistry.SetShowWelcome("False")
-        AddHandler tClose.Tick, Sub()
-                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        If TypeOf o IsNot frmNewMain Then o.Close()
-                                    Next
-                                End Sub
-        tClose.Start()
-        f = New frmNewMain
-        f.Show()
-        Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        cState.bHasChanged = False
-        f.Close()
-        f.Dispose()
-        tClose.Stop()
-        For Each sFile As String In sCopied
-            File.Delete(sFile)
-        Next
-    End Sub
-
-    Private Function CallForm(ByVal sName As String, ByVal ParamArray args() As Object) As Object
-        Return GetType(frmNewMain).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
-    End Function
-
-    Private Function CurrentCase() As cROSAProjItem
-        Dim oProject As cROSAProject = CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
-        Return oProject.Item(CStr(cState.nCurrentCase))
-    End Function
+    Inherits MainWindowTest
 
     <Fact>
     Public Sub StartLoadsTheDatabaseAndReachesReady()

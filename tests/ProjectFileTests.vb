@@ -7,62 +7,11 @@ Imports ROSA8
 ''' Project files as File > Save As and File > Open handle them: clsSaveProject.SaveProject writes
 ''' the .rosa (a zip whose first entry is the project XML, staged in StartupPath\temp) and
 ''' clsGetProject.GetProject reads it back. The project is made in the main window as a user
-''' makes it. Data files missing in Application.StartupPath are copied there for the test, and
-''' message boxes are closed with their captions noted.
+''' makes it.
 ''' </summary>
 <Collection("RosaMain")>
 Public Class ProjectFileTests
-    Implements IDisposable
-
-    Private ReadOnly f As frmNewMain
-    Private ReadOnly tClose As New Timer With {.Interval = 100}
-    Private ReadOnly sCopied As New List(Of String)
-    Private ReadOnly sCaptions As New List(Of String)
-    Private ReadOnly sDir As String = Path.Combine(Path.GetTempPath(), "ProjectFileTests" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
-    Private ReadOnly bMadeTemp As Boolean
-
-    Public Sub New()
-        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSA.log"}
-            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
-            If Not File.Exists(sTarget) Then
-                If sName <> "ROSA.log" Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), sTarget)
-                sCopied.Add(sTarget)
-            End If
-        Next
-        bMadeTemp = Not Directory.Exists(sTempDir)
-        Directory.CreateDirectory(sTempDir)
-        Directory.CreateDirectory(sDir)
-        clsAppRegistry.SetShowWelcome("False")
-        AddHandler tClose.Tick, Sub()
-                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        If TypeOf o IsNot frmNewMain Then
-                                            sCaptions.Add(o.Text)
-                                            o.Close()
-                                        End If
-                                    Next
-                                End Sub
-        tClose.Start()
-        f = New frmNewMain
-        f.Show()
-        Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        cState.bHasChanged = False
-        f.Close()
-        f.Dispose()
-        tClose.Stop()
-        For Each sFile As String In sCopied
-            File.Delete(sFile)
-        Next
-        If bMadeTemp Then Directory.Delete(sTempDir, True)
-        Directory.Delete(sDir, True)
-    End Sub
-
-    Private Function Project() As cROSAProject
-        Return CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
-    End Function
+    Inherits MainWindowTest
 
     Private Shared Function Conc(ByVal oFeed As cWater, ByVal sIon As String) As Double
         Return oFeed.Impurities(oFeed.fdSoluteIndex(sIon)).Concentration.Value
@@ -91,7 +40,7 @@ Public Class ProjectFileTests
         f.btnAddCase.PerformClick()
         f.txtDesignNotes.Text = "second"
 
-        Dim sFile As String = Path.Combine(sDir, "Plant A.rosa")
+        Dim sFile As String = Path.Combine(sOutDir, "Plant A.rosa")
         Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
         Assert.Equal(0, RosaMain.EH.colMsg.Count)
 
@@ -115,7 +64,7 @@ Public Class ProjectFileTests
 
     <Fact>
     Public Sub DamagedFileIsReportedAndGivesAnEmptyProject()
-        Dim sFile As String = Path.Combine(sDir, "damaged.rosa")
+        Dim sFile As String = Path.Combine(sOutDir, "damaged.rosa")
         File.WriteAllText(sFile, "not a zip archive")
 
         Dim oOpened As cROSAProject = New clsGetProject().GetProject(sFile, f.ToolStripProgressBar1)

@@ -1,0 +1,107 @@
+Imports System.Data
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ROSA8
+
+''' <summary>
+''' The main window as the program makes it: New frmNewMain, then Show, whose Load runs
+''' RosaMain.Main. The program reads its data files and stylesheets from Application.StartupPath,
+''' which under the test runner is the test host's folder, not the test output folder: files
+''' missing there are copied from the output folder for the test and removed after it, with the
+''' logs and the temp folder the program writes there. Message boxes raised on the way (the
+''' expiry notice of the shipped data) are closed as a user would close them, and their captions
+''' noted. Reports go to a folder of the test's own.
+''' </summary>
+<Collection("RosaMain")>
+Public MustInherit Class MainWindowTest
+    Implements IDisposable
+
+    Protected ReadOnly f As frmNewMain
+    Protected ReadOnly sCaptions As New List(Of String)
+    Protected ReadOnly sOutDir As String = Path.Combine(Path.GetTempPath(), "MainWindowTest" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly tClose As New Timer With {.Interval = 100}
+    Private ReadOnly sCopied As New List(Of String)
+    Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
+    Private ReadOnly bMadeTemp As Boolean = Not Directory.Exists(sTempDir)
+
+    Protected Sub New()
+        For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSADetailedEN.xslt", "ROSAOverviewEN.xslt", "ROSA.log", "CalcEngine.Log"}
+            Dim sTarget As String = Path.Combine(Application.StartupPath, sName)
+            If Not File.Exists(sTarget) Then
+                ' the program and the engine write their logs there themselves
+                If Not sName.EndsWith(".log", StringComparison.OrdinalIgnoreCase) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), sTarget)
+                sCopied.Add(sTarget)
+            End If
+        Next
+        Directory.CreateDirectory(sTempDir)
+        Directory.CreateDirectory(sOutDir)
+        clsAppRegistry.SetShowWelcome("False")
+        AddHandler tClose.Tick, Sub()
+                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If Not TypeOf o Is frmNewMain AndAlso Not TypeOf o Is frmReport AndAlso Not TypeOf o Is frmBatchOutput Then
+                                            sCaptions.Add(o.Text)
+                                            o.Close()
+                                        End If
+                                    Next
+                                End Sub
+        tClose.Start()
+        f = New frmNewMain
+        f.Show()
+        Application.DoEvents()
+        cState.bSaveOutputFilesInDefaultFolder = True
+        cState.sDefaultFolder = sOutDir
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        cState.bHasChanged = False
+        cState.bBatchMode = False
+        For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+            o.Close()
+            o.Dispose()
+        Next
+        tClose.Stop()
+        For Each sFile As String In sCopied
+            File.Delete(sFile)
+        Next
+        If bMadeTemp Then Directory.Delete(sTempDir, True)
+        Directory.Delete(sOutDir, True)
+    End Sub
+
+    Protected Function CallForm(ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(frmNewMain).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
+    End Function
+
+    Protected Function Project() As cROSAProject
+        Return CType(GetType(frmNewMain).GetField("oProject", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), cROSAProject)
+    End Function
+
+    Protected Function CurrentCase() As cROSAProjItem
+        Return Project().Item(CStr(cState.nCurrentCase))
+    End Function
+
+    ''' <summary>A click on a tab's header, which is what runs the Report tab's projection.</summary>
+    Protected Sub ClickTab(ByVal nTab As Integer)
+        f.TabControl1.SelectedIndex = nTab
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.TabControl1, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Water type 1 and a brackish feed typed into the ion grid of the Feedwater tab.</summary>
+    Protected Sub EnterFeed()
+        f.cboWater.SelectedIndex = 1
+        f.chkEnterSolutes.Checked = True
+        Dim oFeed As cWater = CurrentCase().WaterFeeds(1)
+        Dim dConc As New Dictionary(Of String, Double) From {{"NA", 605}, {"CL", 900}, {"CA", 80}, {"MG", 30}, {"SO4", 200}, {"HCO3", 200}, {"SIO2", 20}}
+        Dim oIons As clsIonTable = CType(GetType(frmNewMain).GetField("IonT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsIonTable)
+        For Each r As DataRow In oIons.IonTable.Rows
+            For i As Short = 1 To oFeed.Impurities.Count
+                If oFeed.Impurities(i).Component.ID = CInt(r("COL_MAT_ID")) AndAlso dConc.ContainsKey(oFeed.Impurities(i).Component.Short_Name) Then
+                    r("COL_MAT_CONC") = dConc(oFeed.Impurities(i).Component.Short_Name)
+                End If
+            Next
+        Next
+        ' what the grid's AfterColUpdate does for the concentration column
+        CallForm("UpdateFeedTabControls", 3, "MainWindowTest")
+    End Sub
+
+End Class
