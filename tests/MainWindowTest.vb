@@ -86,12 +86,13 @@ Public MustInherit Class MainWindowTest
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Water type 1 and a brackish feed typed into the ion grid of the Feedwater tab.</summary>
-    Protected Sub EnterFeed()
+    ''' <summary>Water type 1 and a brackish feed typed into the ion grid of the Feedwater tab, its
+    ''' sodium chloride dSalt times as strong.</summary>
+    Protected Sub EnterFeed(Optional ByVal dSalt As Double = 1)
         f.cboWater.SelectedIndex = 1
         f.chkEnterSolutes.Checked = True
         Dim oFeed As cWater = CurrentCase().WaterFeeds(1)
-        Dim dConc As New Dictionary(Of String, Double) From {{"NA", 605}, {"CL", 900}, {"CA", 80}, {"MG", 30}, {"SO4", 200}, {"HCO3", 200}, {"SIO2", 20}}
+        Dim dConc As New Dictionary(Of String, Double) From {{"NA", 605 * dSalt}, {"CL", 900 * dSalt}, {"CA", 80}, {"MG", 30}, {"SO4", 200}, {"HCO3", 200}, {"SIO2", 20}}
         Dim oIons As clsIonTable = CType(GetType(frmNewMain).GetField("IonT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsIonTable)
         For Each r As DataRow In oIons.IonTable.Rows
             For i As Short = 1 To oFeed.Impurities.Count

@@ -54,6 +54,26 @@ Public Class RunTests
     End Sub
 
     <Fact>
+    Public Sub ReportTabRunIntoAFolderThatCantBeWrittenIsCanceled()
+        EnterFeed()
+        cState.sDefaultFolder = Path.Combine(sOutDir, "missing")
+
+        ClickTab(4)
+
+        Assert.Contains("ROSA File Manager", sCaptions)
+        Assert.StartsWith("Run canceled.", f.ToolStripStatusLabel3.Text)
+    End Sub
+
+    <Fact>
+    Public Sub FeedNeedingMoreThan2000PsiIsReported()
+        EnterFeed(140)
+
+        ClickTab(4)
+
+        Assert.Contains("CalcEngine", sCaptions)
+    End Sub
+
+    <Fact>
     Public Sub ReportTabWithoutWaterTypeAsksForItAndShowsFeedTab()
         ClickTab(4)
 
