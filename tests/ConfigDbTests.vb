@@ -1,6 +1,3 @@
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' The configuration database shipped next to ROSA8.exe (ROSACFG.ROSADB, built from
 ''' 002_ROSA8/src/Data/ROSACFG.xml), read through RosaMain.ProcessConfigDB as start-up and

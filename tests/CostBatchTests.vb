@@ -1,8 +1,3 @@
-Imports System.Data
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' The jobs that read a projection's results: the cost analysis (Cost tab, a FarPoint sheet
 ''' filled by modSpreadControl) and the batch (sensitivity) runs of the Report tab, after the feed

@@ -1,9 +1,3 @@
-Imports System.Data
-Imports System.Reflection
-Imports System.Text.RegularExpressions
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' Design rules checked through a projection run as a user runs it, the way RunTests does it: a
 ''' stage recycle still balances the raw feed against permeate and concentrate, and a second pass

@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' The main window's start, its cases, its unit sets and its pass recycle.
 ''' </summary>

@@ -1,8 +1,3 @@
-Imports System.Data
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' The main window as the program makes it: New frmNewMain, then Show, whose Load runs
 ''' RosaMain.Main. The program reads its data files and stylesheets from Application.StartupPath,

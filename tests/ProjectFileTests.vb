@@ -1,8 +1,3 @@
-Imports System.Data
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' Project files as File > Save As and File > Open handle them: clsSaveProject.SaveProject writes
 ''' the .rosa (a zip whose first entry is the project XML, staged in StartupPath\temp) and

@@ -1,9 +1,3 @@
-Imports System.Data
-Imports System.Reflection
-Imports System.Text.RegularExpressions
-Imports System.Windows.Forms
-Imports ROSA8
-
 ''' <summary>
 ''' The projection as a user runs it: a new project in the main window, a water type and a feed
 ''' entered ion by ion, then a click on the Report tab, which runs the engine and writes the

@@ -1,5 +1,3 @@
-Imports ROSA8
-
 ''' <summary>
 ''' The desktop program's value and collection types at work in its own routines: a pass built
 ''' and cut back stage by stage, a flow-unit change over a case, and the Scaling tab's feed

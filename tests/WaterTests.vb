@@ -1,5 +1,3 @@
-Imports ROSA8
-
 ''' <summary>
 ''' The water class at work in the program's own feed routines: a feed entered ion by ion and
 ''' prepared for the engine as RunCalcs does it, the carbonate species on a pH change as
