@@ -6,16 +6,7 @@
 ''' </summary>
 <Collection("RosaMain")>
 Public Class TypesTests
-
-    ' the pass concentrate node (ROSAruntime.PASS_CONCENTRATE_OUTPUT, a Friend constant)
-    Private Const PASS_CONCENTRATE_OUTPUT As Short = 121
-    Private Shared ReadOnly DbPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ROSACFG.ROSADB")
-
-    Public Sub New()
-        cState.bReadOnly = True
-        RosaMain.EH = New clsErrors
-        Assert.True(RosaMain.ProcessConfigDB(DbPath))
-    End Sub
+    Inherits ConfigDbTest
 
     <Fact>
     Public Sub PassIsBuiltAndCutBackStageByStage()
@@ -43,11 +34,11 @@ Public Class TypesTests
         ' only the last stage may go; the first stage then takes over its concentrate destination
         oPass.Stages(1).Concentrate_destination_type = enumFlowDestination.FD_Stage
         oPass.Stages(1).Concentrate_Destination_Idx = 2
-        oPass.Stages(2).Concentrate_destination_type = PASS_CONCENTRATE_OUTPUT
+        oPass.Stages(2).Concentrate_destination_type = ROSAruntime.PASS_CONCENTRATE_OUTPUT
         Assert.Equal("Only the last stage can be removed from this form.", RosaMain.RmStageinPass(oPass, 1))
         Assert.Null(RosaMain.RmStageinPass(oPass, 2))
         Assert.Equal(1, oPass.Stages.Count)
-        Assert.Equal(PASS_CONCENTRATE_OUTPUT, oPass.Stages(1).Concentrate_destination_type)
+        Assert.Equal(ROSAruntime.PASS_CONCENTRATE_OUTPUT, oPass.Stages(1).Concentrate_destination_type)
     End Sub
 
     <Fact>

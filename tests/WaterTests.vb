@@ -6,15 +6,7 @@
 ''' </summary>
 <Collection("RosaMain")>
 Public Class WaterTests
-
-    ' from the test folder: the assemblies run from a shadow copy that holds no data files
-    Private Shared ReadOnly DbPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ROSACFG.ROSADB")
-
-    Public Sub New()
-        cState.bReadOnly = True
-        RosaMain.EH = New clsErrors
-        Assert.True(RosaMain.ProcessConfigDB(DbPath))
-    End Sub
+    Inherits ConfigDbTest
 
     <Fact>
     Public Sub FeedBalancedWithNaClIsNeutralWithTheTdsOfItsIons()
