@@ -184,7 +184,7 @@ eh:
 
         oA.CalEquivConc()
         oA.TDS.Value = oProjItem.WaterFed.TDS.Value + priSumConc(oA) - dSum0
-        oA.IonStrength = priIonStrength(oA)
+        oA.IonStrength = 0 ' worked out again by cWater from the dosed solutes
         oA.Lsi = CalcLSIonWaterConc(oA, 1.0#, TempC, lRet, sMsg)
         oA.StiffDavis = oProjItem.CalStiffDavis(-1, TempC, oA.pH, oA)
 
@@ -192,7 +192,7 @@ eh:
         oProjItem.CalcIPRejectFromAdj(Mf, "cROSAFeed:priAdjustFeed")
         With oProjItem.Fed_Rejected
             .Temperature.Value = TempC
-            .IonStrength = priIonStrength(oProjItem.Fed_Rejected)
+            .IonStrength = 0
             .Lsi = CalcLSIonWaterConc(oProjItem.Fed_Rejected, 1.0#, TempC, lRet, sMsg)
             .StiffDavis = oProjItem.CalStiffDavis(-1, TempC, .pH, oProjItem.Fed_Rejected)
         End With
@@ -215,16 +215,6 @@ eh:
         Dim oS As cSolute
         For Each oS In oW.Impurities
             priSumConc = priSumConc + oS.Concentration.Value
-        Next
-    End Function
-
-    ''' <summary>
-    ''' Ionic strength in mol/L: half the sum of molality times charge squared.
-    ''' </summary>
-    Private Function priIonStrength(ByVal oW As cWater) As Double
-        Dim oS As cSolute
-        For Each oS In oW.Impurities
-            If oS.Component.WM.Value > 0 Then priIonStrength = priIonStrength + 0.5 * oS.Concentration.Value / (oS.Component.WM.Value * 1000) * oS.Component.Charge ^ 2
         Next
     End Function
 
