@@ -93,6 +93,13 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub ReadmeExampleSystemRuns()
+        Dim doc As New XmlDocument
+        doc.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "example-system.xml"))
+        AssertPlant(Run(doc), "2", "3")
+    End Sub
+
+    <Fact>
     Public Sub TwoStagesWithPermeateConvergence()
         Dim res = Run(SystemXml(6, "6", "5",
             "<convergence id=""P1 C1""><feed1 stream=""2""/><feed2 stream=""4""/><output stream=""6""/></convergence>" &

@@ -5,7 +5,7 @@
 ''' missing there are copied from the output folder for the test and removed after it, with the
 ''' logs and the temp folder the program writes there. Message boxes raised on the way (the
 ''' expiry notice of the shipped data) are closed as a user would close them, and their captions
-''' noted. Reports go to a folder of the test's own.
+''' noted. Reports go to a folder of the test's own. The user's settings are put back as they were.
 ''' </summary>
 <Collection("RosaMain")>
 Public MustInherit Class MainWindowTest
@@ -18,6 +18,8 @@ Public MustInherit Class MainWindowTest
     Private ReadOnly sCopied As New List(Of String)
     Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
     Private ReadOnly bMadeTemp As Boolean = Not Directory.Exists(sTempDir)
+    ' the user's settings as the test found them (Nothing when there were none), put back after it
+    Private ReadOnly sSettings(,) As String = GetAllSettings(RosaMain.sRegKey, "UserInfo")
 
     Protected Sub New()
         For Each sName As String In {"ROSACFG.ROSADB", "urls.xml", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "ROSADetailedEN.xslt", "ROSAOverviewEN.xslt", "ROSA.log", "CalcEngine.Log"}
@@ -55,6 +57,10 @@ Public MustInherit Class MainWindowTest
             o.Dispose()
         Next
         tClose.Stop()
+        DeleteSetting(RosaMain.sRegKey, "UserInfo")
+        For i As Integer = 0 To If(sSettings Is Nothing, -1, sSettings.GetUpperBound(0))
+            SaveSetting(RosaMain.sRegKey, "UserInfo", sSettings(i, 0), sSettings(i, 1))
+        Next
         For Each sFile As String In sCopied
             File.Delete(sFile)
         Next
