@@ -60,10 +60,14 @@ Public Class frmErrorMgr
         Dim sFile As String
 
         Dim wc As New WebClient()
+        Dim xmlDoc As New System.Xml.XmlDocument
         With wc
-            strLoc = "http://support.example/RosaUpload/frmMain.aspx"
-            sFile = Application.StartupPath & "\rosa.log"
+            sFile = Application.StartupPath & "\ROSA.log"
             On Error GoTo ShowErr
+            ' the upload address is read from urls.xml next to the program, as the other addresses
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.Load(Application.StartupPath & "\urls.xml")
+            strLoc = xmlDoc.SelectSingleNode("/URLS/ErrorUpload").InnerText
 
             Cursor.Current = Cursors.WaitCursor
             mResponse = .UploadFile(strLoc, sFile)
@@ -94,7 +98,7 @@ ShowErr:
 
     Private Sub AppendLogFile()
         Dim sfile As String
-        sfile = Application.StartupPath & "\Rosa.log"
+        sfile = Application.StartupPath & "\ROSA.log"
         LogFile = FreeFile()
         ' Append keeps the existing log; the e-mail and comments land at its end and go out with
         ' the upload below.

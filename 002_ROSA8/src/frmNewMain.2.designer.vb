@@ -21,6 +21,7 @@ Partial Class frmNewMain
     Friend WithEvents mnuSpecialElements As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFilesAndFolders As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuUserData As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEngineConstants As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDatabase As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuAbout As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuZentaVikWeb As System.Windows.Forms.ToolStripMenuItem

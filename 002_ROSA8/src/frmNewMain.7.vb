@@ -415,6 +415,13 @@ ErrorHandler:
         SetHybridTooltip()
         ColorScheme()
     End Sub
+    Private Sub mnuEngineConstants_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEngineConstants.Click
+        Dim oFrm As frmCustomVars
+
+        ' The choice is kept in cState, where the next run and the next opening read it.
+        oFrm = New frmCustomVars
+        oFrm.ShowDialog()
+    End Sub
 #End Region
 
 #Region " UI Update functions "

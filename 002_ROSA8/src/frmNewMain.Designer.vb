@@ -261,6 +261,7 @@ Partial Class frmNewMain
         Me.mnuDatabase = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuFilesAndFolders = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuUserData = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuEngineConstants = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuHelp = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuAbout = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuZentaVikWeb = New System.Windows.Forms.ToolStripMenuItem
@@ -1860,7 +1861,7 @@ Partial Class frmNewMain
         '
         'mnuOptions
         '
-        Me.mnuOptions.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuBatch, Me.mnuDatabase, Me.mnuFilesAndFolders, Me.mnuUserData})
+        Me.mnuOptions.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuBatch, Me.mnuDatabase, Me.mnuFilesAndFolders, Me.mnuUserData, Me.mnuEngineConstants})
         Me.mnuOptions.Name = "mnuOptions"
         resources.ApplyResources(Me.mnuOptions, "mnuOptions")
         '
@@ -1883,6 +1884,11 @@ Partial Class frmNewMain
         '
         Me.mnuUserData.Name = "mnuUserData"
         resources.ApplyResources(Me.mnuUserData, "mnuUserData")
+        '
+        'mnuEngineConstants
+        '
+        Me.mnuEngineConstants.Name = "mnuEngineConstants"
+        resources.ApplyResources(Me.mnuEngineConstants, "mnuEngineConstants")
         '
         'mnuHelp
         '
