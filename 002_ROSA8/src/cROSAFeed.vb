@@ -164,6 +164,7 @@ eh:
         dDose = priAlk(CT, h0, K1, K2, Kw) - priAlk(CT, h, K1, K2, Kw)
         If iHCO3 > 0 Then oA.Impurities(iHCO3).Concentration.Value = CT * h * K1 / (h * h + h * K1 + K1 * K2) * 61017
         If iCO3 > 0 Then oA.Impurities(iCO3).Concentration.Value = CT * K1 * K2 / (h * h + h * K1 + K1 * K2) * 60009
+        If iCO3 > 0 Then oA.Impurities(iCO3).Balance_Conc.Value = oA.Impurities(iCO3).Concentration.Value
         oA.Equi_CO2 = CT * h * h / (h * h + h * K1 + K1 * K2) * 1000
         oA.pH = dPh
 

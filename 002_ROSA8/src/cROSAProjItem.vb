@@ -959,7 +959,7 @@ eh:
                 mvarWaterFed = New cWater("cROSAProjItem:CalWaterMixture")
             End If
 
-            ' A single feed copies only solutes and pH. Temperature and TDS are not set and no
+            ' A single feed copies only solutes, pH and CO2. Temperature and TDS are not set and no
             ' rebalance runs. pH is set only when the feed has at least one solute.
             If mvarWaterFeeds.Count = 1 Then
                 For iSolu = 1 To mvarWaterFeeds(1).Impurities.Count
@@ -974,6 +974,7 @@ eh:
                     mvarWaterFed.Impurities.Add(o, CStr(iSolu), "cROSAProjItem:CalWaterMixture")
                     mvarWaterFed.pH = mvarWaterFeeds(1).pH
                 Next iSolu
+                mvarWaterFed.Equi_CO2 = mvarWaterFeeds(1).Equi_CO2
 
                 Exit Sub
             End If

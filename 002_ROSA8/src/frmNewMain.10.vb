@@ -62,9 +62,7 @@ Partial Public Class frmNewMain
             oProject.Cases(cState.nCurrentCase).WaterFed.Temperature.Value = cState.dTemperature
             UpdateTemperatures("btnWaterLib_Click")
 
-            oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).pH = cWaterProfile.dPh
-            oProject.Cases(cState.nCurrentCase).WaterFed.pH = cWaterProfile.dPh
-            ' The text box is set before UpdateFeedPH so the shown pH matches the model.
+            ' UpdateFeedPH takes the profile's pH from the text box into the case and the System pH.
             txtFeedPh.Text = CStr(cWaterProfile.dPh)
             Call UpdateFeedPH()
 

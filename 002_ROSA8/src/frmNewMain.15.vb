@@ -247,6 +247,12 @@ ErrHandler:
     Private Sub rbCurrentPass2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbCurrentPass2.Click
 
         If rbCurrentPass2.Checked = True Then
+            ' Passes.Item(2) below needs a second pass. Without one, pass 1 stays chosen as it was.
+            If oProject(cState.nCurrentCase).RO_System.Passes.Count = 1 Then
+                MsgBox("Need to add a pass.")
+                rbCurrentPass1.Checked = True
+                Exit Sub
+            End If
             cState.bDraw = True
             cState.nCurrentPass = 2
             cState.nCurrentStage = 1
@@ -257,13 +263,6 @@ ErrHandler:
             UpdateBoostControls(True)
 
             UpdateFeedPressureControls(False)
-
-            ' Passes.Item(2) below needs a second pass. Note that the state and the boost and feed
-            ' pressure controls have already been switched to pass 2 by this point.
-            If oProject(cState.nCurrentCase).RO_System.Passes.Count = 1 Then
-                MsgBox("Need to add a pass.")
-                Exit Sub
-            End If
 
             FillElementTypes(oProject(cState.nCurrentCase).RO_System.Passes.Item(2).feed_stream.Water_Type_ID, "rbCurrentPass2")
             PassConfigControls(True, "rbCurrentPass2_Click")

@@ -539,17 +539,12 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' Only Click calls UpdateFeedStreams, and ValueChanged does nothing after load. Setting Value
-    ''' in code, as DisplayProjCaseData does, therefore never applies a new stream count.
+    ''' A new count that differs from the case's feeds calls UpdateFeedStreams. Setting Value in
+    ''' code to the case's own count, as DisplayProjCaseData does, therefore changes nothing.
     ''' </summary>
-    Private Sub udFeedStreams_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles udFeedStreams.Click
-        Me.UpdateFeedStreams()
-
-    End Sub
-
     Private Sub udFeedStreams_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles udFeedStreams.ValueChanged
         If Not bFormLoaded Then Exit Sub
-
+        If udFeedStreams.Value <> oProject(cState.nCurrentCase).WaterFeeds.Count Then Me.UpdateFeedStreams()
     End Sub
 
     ''' <summary>

@@ -1,0 +1,92 @@
+''' <summary>
+''' The Feedwater, Scaling and System Configuration tabs: feed streams, the waters the scaling
+''' grid shows, a loaded water profile and the pass choice.
+''' </summary>
+<Collection("RosaMain")>
+Public Class FeedWaterTests
+    Inherits MainWindowTest
+
+    <Fact>
+    Public Sub FeedStreamSpinnerAddsAndRemovesFeedsOncePerChange()
+        f.udFeedStreams.Enabled = True
+        ' the prompt to add a feed appears and, answered No, the count goes back
+        f.udFeedStreams.Value = 2
+        Assert.Contains("ADD WATER", sCaptions)
+        Assert.Equal(1, CurrentCase().WaterFeeds.Count)
+        Assert.Equal(1D, f.udFeedStreams.Value)
+        ' three feeds made by hand: one step down removes one feed, the Click after it none
+        CallForm("AddWater2Feeds", "", 0.3)
+        CallForm("AddWater2Feeds", "", 0.2)
+        f.udFeedStreams.Value = 3
+        Assert.Equal(3, CurrentCase().WaterFeeds.Count)
+        f.udFeedStreams.Value = 2
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.udFeedStreams, {EventArgs.Empty})
+        Assert.Equal(2, CurrentCase().WaterFeeds.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SingleFeedMixtureKeepsTheFeedCO2()
+        EnterFeed()
+        Assert.True(CurrentCase().WaterFeeds(1).Equi_CO2 > 0)
+        Assert.Equal(CurrentCase().WaterFeeds(1).Equi_CO2, CurrentCase().WaterFed.Equi_CO2)
+    End Sub
+
+    <Fact>
+    Public Sub AdjustedFeedCO3RowFollowsTheDosingPh()
+        EnterFeed()
+        ClickTab(2)
+        f.txtScalePh.Text = "6.5"
+        CallForm("CalcScalePh")
+        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim r As DataRow = oGrid.ScalingTable.Rows.Cast(Of DataRow).First(Function(x) CStr(x(0)) = "CO3 (mg/l)")
+        Dim oAdj As cWater = CurrentCase().Fed_Adjusted
+        Assert.Equal(6.5, oAdj.pH)
+        Assert.Equal(oAdj.Impurities(oAdj.fdSoluteIndex("CO3")).Concentration.Value.ToString("0.000"), CStr(r(2)))
+        Assert.True(CDbl(r(2)) < CDbl(r(1)) / 5)
+    End Sub
+
+    <Fact>
+    Public Sub LoadedWaterProfileSetsTheSystemPh()
+        EnterFeed()
+        Dim sLib As String = Path.Combine(sOutDir, "lib")
+        Directory.CreateDirectory(sLib)
+        cState.sWaterLibFolder = sLib
+        cWaterProfile.Clear()
+        cWaterProfile.dCa = 95 : cWaterProfile.dNa = 150 : cWaterProfile.dHCO3 = 250 : cWaterProfile.dCl = 200 : cWaterProfile.dPh = 7.8 : cWaterProfile.dTempC = 25 : cWaterProfile.dTempF = 77
+        cWaterProfile.Save(Path.Combine(sLib, "well.xml"))
+        cWaterProfile.Clear()
+        ' the library window chooses the profile and opens it before the window closer runs
+        Dim tPick As New Timer With {.Interval = 10}
+        AddHandler tPick.Tick, Sub()
+                                   For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If TypeOf o Is frmWaterLib AndAlso o.Visible Then
+                                           tPick.Stop()
+                                           CType(o.Controls.Find("lstProfiles", True)(0), ListBox).SelectedIndex = 0
+                                           CType(o.Controls.Find("btnOpen", True)(0), Button).PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        tPick.Start()
+        ClickTab(1)
+        f.btnOpenWaterProfileLibrary.PerformClick()
+        tPick.Dispose()
+        Assert.Equal(7.8, CurrentCase().WaterFeeds(1).pH)
+        Assert.Equal("7.80", f.lblSystemPh.Text)
+    End Sub
+
+    <Fact>
+    Public Sub RefusedPass2LeavesPass1Chosen()
+        ClickTab(3)
+        Dim nShown As Integer = sCaptions.Count
+        f.rbCurrentPass2.PerformClick()
+        Application.DoEvents()
+        Assert.Equal(nShown + 1, sCaptions.Count)
+        Assert.True(f.rbCurrentPass1.Checked)
+        Assert.Equal(1, cState.nCurrentPass)
+        ' the next vessel count goes to pass 1
+        f.txtNumPV.Text = "3"
+        Assert.Equal(3, CurrentCase().RO_System.Passes(1).Stages("1").Num_PVs)
+        Assert.Equal(0, RosaMain.EH.colMsg.Count)
+    End Sub
+
+End Class
