@@ -9,7 +9,6 @@ Public Class EngineConstantsTests
     Public Sub MenuItemOpensConstantsWindowAnd61ChoiceShowsAgainAndReachesTheEngine()
         Dim bShown61 As New List(Of Boolean)
         ' the window is modal: it is answered by a timer of the test's own instead of the base class's, which only closes it
-        Dim tBase As Timer = CType(GetType(MainWindowTest).GetField("tClose", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Me), Timer)
         Dim tAnswer As New Timer With {.Interval = 10}
         AddHandler tAnswer.Tick, Sub()
                                      For Each o As frmCustomVars In Application.OpenForms.OfType(Of frmCustomVars).ToList()
@@ -18,12 +17,12 @@ Public Class EngineConstantsTests
                                          o.Close()
                                      Next
                                  End Sub
-        tBase.Stop()
+        tClose.Stop()
         tAnswer.Start()
         f.mnuEngineConstants.PerformClick()
         f.mnuEngineConstants.PerformClick()
         tAnswer.Stop()
-        tBase.Start()
+        tClose.Start()
         EnterFeed()
         ClickTab(4)
         Dim oEngineFlag As FieldInfo = GetType(RosaCalcEngine2.XMLEngine).Assembly.GetType("RosaCalcEngine2.BasRosaCal").GetField("bUse61Constants")

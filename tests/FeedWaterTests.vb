@@ -55,7 +55,7 @@ Public Class FeedWaterTests
         cWaterProfile.dCa = 95 : cWaterProfile.dNa = 150 : cWaterProfile.dHCO3 = 250 : cWaterProfile.dCl = 200 : cWaterProfile.dPh = 7.8 : cWaterProfile.dTempC = 25 : cWaterProfile.dTempF = 77
         cWaterProfile.Save(Path.Combine(sLib, "well.xml"))
         cWaterProfile.Clear()
-        ' the library window chooses the profile and opens it before the window closer runs
+        ' the library window chooses the profile and opens it
         Dim tPick As New Timer With {.Interval = 10}
         AddHandler tPick.Tick, Sub()
                                    For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -66,10 +66,12 @@ Public Class FeedWaterTests
                                        End If
                                    Next
                                End Sub
-        tPick.Start()
         ClickTab(1)
+        tClose.Stop()
+        tPick.Start()
         f.btnOpenWaterProfileLibrary.PerformClick()
         tPick.Dispose()
+        tClose.Start()
         Assert.Equal(7.8, CurrentCase().WaterFeeds(1).pH)
         Assert.Equal("7.80", f.lblSystemPh.Text)
     End Sub

@@ -14,7 +14,8 @@ Public MustInherit Class MainWindowTest
     Protected ReadOnly f As frmNewMain
     Protected ReadOnly sCaptions As New List(Of String)
     Protected ReadOnly sOutDir As String = Path.Combine(Path.GetTempPath(), "MainWindowTest" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly tClose As New Timer With {.Interval = 100}
+    ' closes the dialogs that open on the way; a test that answers a dialog itself stops it meanwhile
+    Protected ReadOnly tClose As New Timer With {.Interval = 100}
     Private ReadOnly sCopied As New List(Of String)
     Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
     Private ReadOnly bMadeTemp As Boolean = Not Directory.Exists(sTempDir)
