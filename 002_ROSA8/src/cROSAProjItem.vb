@@ -793,6 +793,7 @@ eh:
         oTarget.Temperature.Value = oSrc.Temperature.Value
 
         oTarget.Water_Type = oSrc.Water_Type
+        oTarget.Water_Type_ID = oSrc.Water_Type_ID
 
         For i = oTarget.Impurities.Count To 1 Step -1
             oTarget.Impurities.Remove(i)

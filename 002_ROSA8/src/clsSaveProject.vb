@@ -187,9 +187,7 @@ ErrHandler:
         NewNode.AppendChild(CaseNode)
         'Temperature
         CaseNode = xDoc.CreateNode(XmlNodeType.Element, "Temperature", "")
-        ' The temperature is read from the global cState rather than from objCase, so every case
-        ' in the file gets the same value.
-        CaseNode.InnerText = CStr(cState.dTemperature)
+        CaseNode.InnerText = CStr(objCase.WaterFed.Temperature.Value)
         NewNode.AppendChild(CaseNode)
         'pH
         CaseNode = xDoc.CreateNode(XmlNodeType.Element, "pH", "")

@@ -393,6 +393,8 @@ ERROR_HANDLER:
 
                 ' The run number advances on every report-tab visit, including batch runs.
                 cState.lRunNumber = cState.lRunNumber + 1
+                ' The run reports only its own errors, not those logged before it.
+                EH.colMsg.Clear()
 
                 ' A read-only project writes nothing to the log file.
                 If cState.bReadOnly = False Then

@@ -183,6 +183,8 @@ Partial Public Class frmNewMain
         ' waits until it closes.
         formMgr = New frmCaseMgr(oProject)
         formMgr.ShowDialog()
+        ' Moved cases change places: the case now at the current place is shown.
+        CaseChanged()
 
     End Sub
 

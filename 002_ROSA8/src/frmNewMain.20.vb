@@ -185,9 +185,10 @@ ErrHandler:
         ResetProject()
         ResetUI()
 
-        ' Input and output folders follow the file, and Save As starts there.
+        ' The input folder follows the file (the output folder only when the user chose that
+        ' option), and Save As starts there.
         sFolder = sFile.Substring(0, Math.Max(sFile.LastIndexOfAny(New Char() {"\"c, "/"c}), 0))
-        cState.sCurrentTargetOutputFolder = sFolder
+        If cState.bSaveOutputFilesInSameAsInputFileFolder Then cState.sCurrentTargetOutputFolder = sFolder
         cState.sCurrentTargetInputFolder = sFolder
         cState.sFileOpenedByIcon = sFolder
 

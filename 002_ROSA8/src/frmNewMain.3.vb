@@ -287,7 +287,7 @@ bad:
             oDrawing.DrawSystem(Panel1, oProject.Item(CStr(cState.nCurrentCase)))
         End If
         cState.bDraw = False
-        ' The count covers messages logged since the last ResetProject, which empties the list.
+        ' The count covers messages logged since the last ResetProject, save or run, which empty the list.
         If EH.colMsg.Count > 0 Then
             ToolStripStatusLabel3.Text = CStr(EH.colMsg.Count) & " error(s) occurred. See log file."
         End If

@@ -31,6 +31,8 @@ Partial Public Class frmNewMain
         ' Recovery is the permeate-to-feed flow ratio; for example, 75 permeate over 100 feed
         ' gives 0.75.
         oProject.Item(CStr(cState.nCurrentCase)).RO_System.Recovery = gvarPermFlow(0) / gvarFeedGPM(0)
+        ' The default flows are in gpm (flow unit 1), as the default pressure drop is in psig.
+        goRosa.ReCalcProjOnConvUnit(oProject.Item(CStr(cState.nCurrentCase)), 1, oProject.Flow_Unit_Idx, oProject.sFlowUnit, cROSAMain.QtyType.flowunit)
 
         UpdateSystemValues()
         ' Both entries start with the same order: recovery first, feed second, flux third.

@@ -41,9 +41,10 @@ Partial Public Class frmNewMain
             'strip out folder name, make input folder the same
             nIndex = strProjectFolder.LastIndexOfAny("\/".ToCharArray())
             ' The folder is kept without its trailing backslash, e.g. "C:\Data\Plant A.rosa" gives
-            ' "C:\Data"; both target folders follow the opened file.
+            ' "C:\Data"; the input folder follows the opened file, the output folder only when the
+            ' user chose that option.
             strProjectFolder = strProjectFolder.Substring(0, nIndex)
-            cState.sCurrentTargetOutputFolder = strProjectFolder
+            If cState.bSaveOutputFilesInSameAsInputFileFolder Then cState.sCurrentTargetOutputFolder = strProjectFolder
             cState.sCurrentTargetInputFolder = strProjectFolder
 
             'Get the project information
@@ -155,6 +156,8 @@ ErrorHandler:
 
         End If
 
+        ' Errors logged before this save are not this save's.
+        EH.colMsg.Clear()
         bResult = objSaveProject.SaveProject(oProject, cState.sCurrentFileName)
 
         ' Success needs both a True result and an empty error message collection; either failure
@@ -253,6 +256,7 @@ ErrorHandler:
             oProject.Proj_Name = oProject.Proj_Name.Substring(0, nIndex)
 
             Dim objSaveProject2 As New clsSaveProject
+            EH.colMsg.Clear()
             bSuccessFlag = objSaveProject2.SaveProject(oProject, odoSave.FileName)
 
             If bSuccessFlag = True And EH.colMsg.Count = 0 Then

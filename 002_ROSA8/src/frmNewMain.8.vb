@@ -139,6 +139,7 @@ Partial Public Class frmNewMain
         strT = cboBalChem.SelectedItem
 
         oProject.Item(cState.nCurrentCase).Balance_Chem.RName = strT
+        oProject.Item(cState.nCurrentCase).Balance_Chem.ID = RosaMain.goRosa.GetDescID(goBanChems, strT)
 
         GetIonsFromChemical(oProject.Item(cState.nCurrentCase).Balance_Chem, mstrBalCatIon, mstrBalAnion)
     End Sub
@@ -157,7 +158,7 @@ Partial Public Class frmNewMain
         UnitsChanged(sUnit, iUnit)
     End Sub
     Private Sub cboTempUnit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTempUnit.SelectedIndexChanged
-        Dim sTempUnit As String, iTempUnitPrevious As Short
+        Dim sTempUnit As String, iTempUnitPrevious As Short, nCase As Short
         If Not bFormLoaded Then Exit Sub
 
         sTempUnit = cboTempUnit.SelectedItem
@@ -202,25 +203,27 @@ Partial Public Class frmNewMain
         '   end caption change
         'need to convert..  Convert the previous to feed. then feed to Fed stream
 
+        ' Every case's batch limits and hysteresis maximum, and cState.dTemperature, are converted
+        ' here, before RecalcTemp converts the stream temperatures of every case and shows them.
+        For nCase = 1 To oProject.GetMaxCaseNum
+            If iTempUnitPrevious = 1 And cState.nTemperatureUnitIndex = 2 Then
+                'hys value changed after retrieve of hyset value by unit change retrieval   10/18/07
+                If oProject.Item(nCase).HysteresisMaxTemp.Value = 0 Then oProject.Item(nCase).HysteresisMaxTemp.Value = oProject.Item(nCase).WaterFed.Temperature.Value
+                oProject.Item(nCase).BatchMinTemp.Value = cState.CtoF(oProject.Item(nCase).BatchMinTemp.Value)
+                oProject.Item(nCase).BatchMaxTemp.Value = cState.CtoF(oProject.Item(nCase).BatchMaxTemp.Value)
+                oProject.Item(nCase).HysteresisMaxTemp.Value = cState.CtoF(oProject.Item(nCase).HysteresisMaxTemp.Value)
+            End If
+            If iTempUnitPrevious = 2 And cState.nTemperatureUnitIndex = 1 Then
+                oProject.Item(nCase).BatchMinTemp.Value = cState.FtoC(oProject.Item(nCase).BatchMinTemp.Value)
+                oProject.Item(nCase).BatchMaxTemp.Value = cState.FtoC(oProject.Item(nCase).BatchMaxTemp.Value)
+                oProject.Item(nCase).HysteresisMaxTemp.Value = cState.FtoC(oProject.Item(nCase).HysteresisMaxTemp.Value)
+            End If
+        Next
+        If iTempUnitPrevious = 1 And cState.nTemperatureUnitIndex = 2 Then cState.dTemperature = cState.CtoF(cState.dTemperature)
+        If iTempUnitPrevious = 2 And cState.nTemperatureUnitIndex = 1 Then cState.dTemperature = cState.FtoC(cState.dTemperature)
+
         If oProject.Temperature_Unit <> iTempUnitPrevious Then
             RecalcTemp(oProject.Temperature_Unit, iTempUnitPrevious)
-        End If
-
-        ' Only the current case's batch limits, hysteresis maximum and cState.dTemperature are
-        ' converted here. RecalcTemp handles the stream temperatures of every case.
-        If iTempUnitPrevious = 1 And cState.nTemperatureUnitIndex = 2 Then
-            'hys value changed after retrieve of hyset value by unit change retrieval   10/18/07
-            If oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value = 0 Then oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value = cState.dTemperature
-            cState.dTemperature = cState.CtoF(cState.dTemperature)
-            oProject.Item(cState.nCurrentCase).BatchMinTemp.Value = cState.CtoF(oProject.Item(cState.nCurrentCase).BatchMinTemp.Value)
-            oProject.Item(cState.nCurrentCase).BatchMaxTemp.Value = cState.CtoF(oProject.Item(cState.nCurrentCase).BatchMaxTemp.Value)
-            oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value = cState.CtoF(oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value)
-        End If
-        If iTempUnitPrevious = 2 And cState.nTemperatureUnitIndex = 1 Then
-            cState.dTemperature = cState.FtoC(cState.dTemperature)
-            oProject.Item(cState.nCurrentCase).BatchMinTemp.Value = cState.FtoC(oProject.Item(cState.nCurrentCase).BatchMinTemp.Value)
-            oProject.Item(cState.nCurrentCase).BatchMaxTemp.Value = cState.FtoC(oProject.Item(cState.nCurrentCase).BatchMaxTemp.Value)
-            oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value = cState.FtoC(oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value)
         End If
         ' Rebuilt after the conversion so the label shows the converted value with its new unit.
         If oProject.Item(cState.nCurrentCase).bHysteresis Then lblHysTemp.Text = "(" & oProject.Item(cState.nCurrentCase).HysteresisMaxTemp.Value & " " & lblFeedTempUnit.Text & ")"
