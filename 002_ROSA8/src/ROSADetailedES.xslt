@@ -182,6 +182,7 @@
       <xsl:when test="$k = 'ProjectInformation'">Información del proyecto</xsl:when>
       <xsl:when test="$k = 'CaseNotes'">Notas del caso</xsl:when>
       <xsl:when test="$k = 'HPPumpFlow'">Caudal de la bomba de alta presión</xsl:when>
+      <xsl:when test="$k = 'FeedFlow' and parent::PassSummary">Caudal de agua bruta</xsl:when>
       <xsl:when test="$k = 'FeedFlow'">Caudal de alimentación</xsl:when>
       <xsl:when test="$k = 'FeedPressure'">Presión de alimentación</xsl:when>
       <xsl:when test="$k = 'FoulingFactor'">Factor de ensuciamiento</xsl:when>

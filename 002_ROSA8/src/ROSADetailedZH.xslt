@@ -182,6 +182,7 @@
       <xsl:when test="$k = 'ProjectInformation'">项目信息</xsl:when>
       <xsl:when test="$k = 'CaseNotes'">方案备注</xsl:when>
       <xsl:when test="$k = 'HPPumpFlow'">高压泵流量</xsl:when>
+      <xsl:when test="$k = 'FeedFlow' and parent::PassSummary">原水流量</xsl:when>
       <xsl:when test="$k = 'FeedFlow'">进水流量</xsl:when>
       <xsl:when test="$k = 'FeedPressure'">进水压力</xsl:when>
       <xsl:when test="$k = 'FoulingFactor'">污染因子</xsl:when>

@@ -113,6 +113,7 @@
       <xsl:when test="$k = 'ProjectInformation'">Project information</xsl:when>
       <xsl:when test="$k = 'CaseNotes'">Case notes</xsl:when>
       <xsl:when test="$k = 'HPPumpFlow'">High-pressure pump flow</xsl:when>
+      <xsl:when test="$k = 'FeedFlow' and parent::PassSummary">Raw water flow</xsl:when>
       <xsl:when test="$k = 'FeedFlow'">Feed flow</xsl:when>
       <xsl:when test="$k = 'FeedPressure'">Feed pressure</xsl:when>
       <xsl:when test="$k = 'FoulingFactor'">Fouling factor</xsl:when>

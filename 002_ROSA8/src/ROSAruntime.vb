@@ -968,6 +968,8 @@ EH:
         ' boostPressure/pumpEfficiency/pumpPower children set. Child order in the results
         ' therefore matters.
         EPS = True ' set variable pump flag
+        ' The pass pump's power is this run's: none unless stage 1 brings a variablePump node.
+        If idS = 1 Then Pass.Pump.PumpPower.Value = 0
 
         For Each S In xNode.ChildNodes
             Select Case S.Name

@@ -56,7 +56,8 @@ Public Class c1PD
 
         ' The bitmap is reused and cleared on each call, and the file name is fixed, so each draw
         ' replaces the previous img.gif.
-        bm.Save(cState.sCurrentTargetOutputFolder & "\img.gif", System.Drawing.Imaging.ImageFormat.Gif)
+        ' Bitmap.Save writes outside the managed file layer: GetFullPath gives the system's separators.
+        bm.Save(Path.GetFullPath(Path.Combine(cState.sCurrentTargetOutputFolder, "img.gif")), System.Drawing.Imaging.ImageFormat.Gif)
 
         Exit Sub
 L0:

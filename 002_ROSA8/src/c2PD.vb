@@ -78,7 +78,8 @@ Public Class c2PD
             AddSplitStream()
         End If
         ' Each call overwrites img.gif in the current output folder.
-        bm.Save(cState.sCurrentTargetOutputFolder & "\img.gif", System.Drawing.Imaging.ImageFormat.Gif)
+        ' Bitmap.Save writes outside the managed file layer: GetFullPath gives the system's separators.
+        bm.Save(System.IO.Path.GetFullPath(System.IO.Path.Combine(cState.sCurrentTargetOutputFolder, "img.gif")), System.Drawing.Imaging.ImageFormat.Gif)
         Exit Sub
 L0:
         MessageBox.Show(Err.Description, "DrawP2", _

@@ -186,8 +186,6 @@ Public Class clsRunCalcs
         ' The returned collection holds the engine's text messages that are logged below.
         colOutput = oCalcSys.RunSysCalc(oProject(iCase).RO_System, oSysReport, bHysteresisCase, cState.dHysteresisRunTempC)
         PrintLine(RosaMain.LogFile, "Returned from CalcEngine.")
-        oProject(iCase).RO_System.Passes(1).feed_stream.Flow.Value = dblStageFeed
-        oProject(iCase).RO_System.Passes(1).Stages(1).feed_stream.Flow.Value = dblConcFlow
 
 
         'Check if the lead pressure vessel in the first stage exceeds
@@ -407,6 +405,9 @@ Public Class clsRunCalcs
 
         aName = "ROSA " & cState.sVersion & " ConfigDB " & cState.sConfigDBver
         oReport.GenResults(oProject, iCase, aName, oResultsReport)
+        ' The report has the engine's pass 1 feeds (with any recycle); the design's come back now.
+        oProject(iCase).RO_System.Passes(1).feed_stream.Flow.Value = dblStageFeed
+        oProject(iCase).RO_System.Passes(1).Stages(1).feed_stream.Flow.Value = dblConcFlow
 
         Dim sLangFile As String
         sLangFile = clsAppRegistry.GetReportLanguage

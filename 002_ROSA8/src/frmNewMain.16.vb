@@ -481,6 +481,7 @@ Err_Renamed:
 		txtPass2ConcFlow.Text = getFormatedNum(MaxPassFlow)
 		' Always writes pass 1's side stream, whichever pass is current.
 		oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(1).SideStream = MaxPassFlow
+		oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(1).RecircOption = 2
 		btnSetMaxPassRecycle.Enabled = False
 		
 		ShwPassRecirculation(True, 1, "frmMain:CommandSetMaxPassRecycle_Click")

@@ -471,8 +471,8 @@ ErrHandler:
     ''' feed - feed flow, recovery kept (permeate = feed × recovery);
     ''' Perm - permeate flow, recovery kept (feed = permeate / recovery);
     ''' Recovery - recovery (a fraction), feed kept (permeate = feed × recovery);
-    ''' Total - all the permeate the pass gives to the next pass and the blend, feed kept
-    ''' (recovery = permeate / feed).
+    ''' Total - the permeate the pass gives to the next pass and the blend; its permeate split is
+    ''' added, feed kept (recovery = permeate / feed).
     ''' The concentrate is feed minus permeate. The pass flux is then worked out again;
     ''' bCalcArea also works the membrane area out again first (CalcPassFlux).
     ''' </summary>
@@ -491,8 +491,8 @@ ErrHandler:
                     .Recovery = dblValue
                     .permeate_stream.Flow.Value = .feed_stream.Flow.Value * dblValue
                 Case m_PassOpt.Total
-                    .permeate_stream.Flow.Value = dblValue
-                    If .feed_stream.Flow.Value > 0 Then .Recovery = dblValue / .feed_stream.Flow.Value
+                    .permeate_stream.Flow.Value = dblValue + .PermeateSplitFlow.Value
+                    If .feed_stream.Flow.Value > 0 Then .Recovery = .permeate_stream.Flow.Value / .feed_stream.Flow.Value
             End Select
             .Concentrate_Stream.Flow.Value = .feed_stream.Flow.Value - .permeate_stream.Flow.Value
         End With

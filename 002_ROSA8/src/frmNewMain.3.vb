@@ -163,8 +163,8 @@ bad:
         Call ModifyPassFlow(iOpt, oProject(CStr(cState.nCurrentCase)).RO_System.Passes(lngPassNum), dblF, _
            "ChangePassFlowA", True)
         ' Only a two-pass case is kept in step here. Changing pass 1 sets pass 2 feed to pass 1
-        ' permeate minus the system blend flow (80 - 10 gives 70). Changing pass 2 sets the pass 1
-        ' total to pass 2 feed plus the blend flow.
+        ' permeate minus the system blend flow and its permeate split (80 - 10 gives 70). Changing
+        ' pass 2 sets the pass 1 total to pass 2 feed plus the blend flow (and the split).
         If lngNumPasses = 2 Then
 
             'get System level blend that if passed to the ModifyPassFlow Sub
@@ -176,7 +176,7 @@ bad:
             End If
             If lngPassNum = 1 Then
                 'change flow of pass2.
-                Call ModifyPassFlow(m_PassOpt.Feed, oProject(CStr(cState.nCurrentCase)).RO_System.Passes(2), oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngPassNum).permeate_stream.Flow.Value - dblNewF, "ChangePassFlowB", False)
+                Call ModifyPassFlow(m_PassOpt.Feed, oProject(CStr(cState.nCurrentCase)).RO_System.Passes(2), oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngPassNum).permeate_stream.Flow.Value - dblNewF - oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngPassNum).PermeateSplitFlow.Value, "ChangePassFlowB", False)
             Else
                 Call ModifyPassFlow(m_PassOpt.Total, oProject(CStr(cState.nCurrentCase)).RO_System.Passes(1), oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngPassNum).feed_stream.Flow.Value + dblNewF, "ChangePassFlowC", False)
             End If

@@ -156,6 +156,7 @@ eh:
         dr.Item("Perm Flow") = System.Math.Round(dTotalPvFlow, 4)
         ' Example: a vessel total of 3.0 with 6 vessels gives a stage flow of 18.0.
         dr.Item("Stage Flow") = System.Math.Round(dTotalPvFlow * P1.Stages.Item(CStr(i)).Num_PVs, 2)
+        P1.Stages.Item(CStr(i)).permeate_stream.TDS.Value = 0
         dr.Item("Perm TDS") = System.Math.Round(P1.Stages.Item(CStr(i)).permeate_stream.TDS.Value, 1)
         dt.Rows.Add(dr)
 

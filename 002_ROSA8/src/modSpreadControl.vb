@@ -801,8 +801,9 @@ Module modSpreadControl
         fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.LightGray
         ' Pass specific energy as computed for the design (B32). Net energy in B34 subtracts the
-        ' brine recovery credit from it.
-        fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Text = oProject(cState.nCurrentCase).RO_System.Passes(1).SpecificEnergy
+        ' brine recovery credit from it. The design's figure is per kgal for the US unit sets and
+        ' per m³ for the metric ones (1 kgal is 3.785412 m³).
+        fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Text = oProject(cState.nCurrentCase).RO_System.Passes(1).SpecificEnergy * IIf(oProject.Unit.ID <= 2, IIf(rbEnglish.Checked, 1, 1 / 3.785412), IIf(rbEnglish.Checked, 3.785412, 1))
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = NumType
 
         nRow = 32
@@ -868,8 +869,12 @@ Module modSpreadControl
         ' Annual energy cost is kgal made per year times energy expense per kgal (B37). gpm/1000 ×
         ' 60 × 24 × 365 gives kgal a year: 100 gpm makes 52,560 kgal, which at $0.24/kgal costs
         ' $12,614 a year. B37 is filled two rows below, and auto calculation resolves the forward
-        ' reference.
-        fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "(B14/1000)*(60/1)*(24/1)*(365/1)*B37"
+        ' reference. Metric: m³/h × 24 × 365 gives m³ a year, times energy expense per m³.
+        If rbEnglish.Checked = True Then
+            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "(B14/1000)*(60/1)*(24/1)*(365/1)*B37"
+        Else
+            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B14*(24/1)*(365/1)*B37"
+        End If
         fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = CurrType
 
         nRow = 35
@@ -1488,7 +1493,7 @@ Module modSpreadControl
             End If
             fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.LightGray
-            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Text = oProject(cState.nCurrentCase).RO_System.Passes(2).SpecificEnergy
+            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Text = oProject(cState.nCurrentCase).RO_System.Passes(2).SpecificEnergy * IIf(oProject.Unit.ID <= 2, IIf(rbEnglish.Checked, 1, 1 / 3.785412), IIf(rbEnglish.Checked, 3.785412, 1))
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = NumType
 
             nRow = 69
@@ -1502,9 +1507,13 @@ Module modSpreadControl
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Black
             fpSpread1.Sheets(0).Cells(nRow, nCol).BackColor = Color.White
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).BackColor = Color.White
-            ' Pass 2 has no brine recovery rows. Its annual energy cost is kgal of pass 2 permeate
-            ' a year times energy expense per kgal (B72), which is filled below.
-            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "(B52/1000)*(60/1)*(24/1)*(365/1)*B72"
+            ' Pass 2 has no brine recovery rows. Its annual energy cost is kgal (m³) of pass 2
+            ' permeate a year times energy expense per kgal (m³) (B72), which is filled below.
+            If rbEnglish.Checked = True Then
+                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "(B52/1000)*(60/1)*(24/1)*(365/1)*B72"
+            Else
+                fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B52*(24/1)*(365/1)*B72"
+            End If
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = CurrType
 
             pbSpread.Value = 70

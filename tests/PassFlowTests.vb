@@ -1,0 +1,104 @@
+''' <summary>
+''' Two-pass projections run as RunTests runs them, on a design of pass 1 = 2 vessels × 6
+''' elements and pass 2 = 1 × 6 at 30 gpm: the pass recycle set by its Max button, a permeate split
+''' as the flow calculator leaves it, the pump power of a later run and the metric cost sheet.
+''' </summary>
+<Collection("RosaMain")>
+Public Class PassFlowTests
+    Inherits MainWindowTest
+
+    Public Sub New()
+        EnterFeed()
+        f.rb2Pass.PerformClick()
+        ClickTab(3)
+        f.rbCurrentPass2.PerformClick()
+        f.txtNumElements.Text = "6"
+        f.rbCurrentPass1.PerformClick()
+        f.txtNumPV.Text = "2"
+        f.txtNumElements.Text = "6"
+        CallForm("ChangePassFlow", 1, 0.5, frmNewMain.m_PassOpt.Recovery, "PassFlowTests")
+        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+    End Sub
+
+    Private Function Overview() As String
+        Return File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html"))
+    End Function
+
+    Private Function StreamFlow(ByVal sName As String, ByVal sId As String) As Double
+        Return CDbl(Regex.Match(Overview(), "<td>" & sName & "</td><td>" & sId & "\W*</td><td class=""n"">([\d.]+)</td>").Groups(1).Value)
+    End Function
+
+    <Fact>
+    Public Sub MaxPassRecycleRunBalancesThePassFeedAndDrawsTheDiagram()
+        f.chkRecirc2.Checked = True
+        CallForm("chkRecirc2_Click", f.chkRecirc2, EventArgs.Empty)
+        f.btnSetMaxPassRecycle.PerformClick()
+
+        ClickTab(4)
+
+        Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
+        Dim dFeed As Double = StreamFlow("Raw water", "1") + StreamFlow("Concentrate recycle to pass 1", "R")
+        Assert.True(dFeed > 30.5)
+        Assert.Equal(dFeed, StreamFlow("Pass feed", "2"), 2)
+        Assert.Equal(dFeed, StreamFlow("Feed to stage 1", "3"), 2)
+        Assert.Equal(dFeed, StreamFlow("Concentrate", "5") + StreamFlow("Permeate", "7"), 1)
+        Assert.True(File.Exists(Path.Combine(sOutDir, "img.gif")))
+        ' the pass summary's FeedFlow is the raw water's, for both passes
+        Assert.Equal(2, Regex.Matches(Overview(), "<th>Raw water flow</th><td class=""n"">30.00</td>").Count)
+    End Sub
+
+    <Fact>
+    Public Sub PermeateSplitRunGivesTheFlowCalculatorsFlows()
+        ' what the flow calculator leaves on OK for 30 gpm, 50 % and 80 % with 30 % split off
+        With CurrentCase().RO_System.Passes(1)
+            .PermeateSplitPercent = 0.3
+            .PermeateSplitFlow.Value = 4.5
+            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
+        End With
+        CurrentCase().RO_System.Passes(2).Recovery = 0.8
+        cState.bPermeateSplit = True
+        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+        Assert.Equal(10.5, CurrentCase().RO_System.Passes(2).feed_stream.Flow.Value, 9)
+        CallForm("ChangePassFlow", 2, 10.5, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+        Assert.Equal(15.0, CurrentCase().RO_System.Passes(1).permeate_stream.Flow.Value, 9)
+
+        ClickTab(4)
+        cState.bPermeateSplit = False
+
+        Assert.Equal(15.0, StreamFlow("Permeate", "7"), 1)
+        Assert.Equal(4.5, StreamFlow("Permeate split \(front\)", "S"), 2)
+        Assert.Equal(10.5, StreamFlow("Feed to stage 1", "3A"), 2)
+        Assert.Equal(12.9, CDbl(Regex.Match(Overview(), "Total system product</th><td class=""n"">([\d.]+)").Groups(1).Value), 1)
+    End Sub
+
+    <Fact>
+    Public Sub RunWithAFeedPressureCountsNoEarlierPassPump()
+        ClickTab(4)
+        Assert.True(CurrentCase().RO_System.Passes(1).Pump.PumpPower.Value > 0)
+        ClickTab(3)
+        f.rbCurrentPass1.PerformClick()
+        f.txtFeedPress.Text = "100"
+        CallForm("UpdateFeedPressure")
+
+        ClickTab(4)
+
+        Dim dBooster As Double = CurrentCase().RO_System.Passes(1).Stages(1).BoosterPump.PumpPower.Value
+        Assert.True(dBooster > 0)
+        Assert.Equal(dBooster, CDbl(Regex.Match(Overview(), "Power</th><td class=""n"">([\d.]+)").Groups(1).Value), 2)
+    End Sub
+
+    <Fact>
+    Public Sub MetricCostSheetTakesEnergyPerCubicMetre()
+        ClickTab(4)
+        ClickTab(5)
+        f.rbMetric.Checked = True
+        CallForm("rbMetric_Click", f.rbMetric, EventArgs.Empty)
+
+        Dim oSheet As FarPoint.Win.Spread.SheetView = f.FpSpread1.Sheets(0)
+        ' B31 kW over B14 m³/h is kWh/m³, and a year of it (8760 h) at B11 $/kWh is the cost B35
+        Dim dKW As Double = CDbl(oSheet.Cells(30, 1).Value)
+        Assert.Equal(dKW / CDbl(oSheet.Cells(13, 1).Value), CDbl(oSheet.Cells(31, 1).Value), 2)
+        Assert.InRange(CDbl(oSheet.Cells(34, 1).Value) / (dKW * 8760 * CDbl(oSheet.Cells(10, 1).Value)), 0.999, 1.001)
+    End Sub
+
+End Class
