@@ -35,7 +35,7 @@ Partial Public Class frmNewMain
                 txtAdjPh.Enabled = True
                 ' Choosing "None" clears the pH, chemical name, ID and dosing amount of the side
                 ' feed.
-                If DosingChemName = "None" Then
+                If DosingChemName = sNone Then
                     txtAdjPh.Text = sNone
                     oProject(cState.nCurrentCase).RO_System.Passes.Item(CurrPass).SideFeed.PH = 0.0#
                     oProject(cState.nCurrentCase).RO_System.Passes.Item(CurrPass).SideFeed.Dosing_Chem.RName = ""
@@ -329,13 +329,13 @@ ErrHandler:
         ' amount.
         If Not IsNumeric(s) Or cboDosingChem.Text = sNone Then
             'set pH to zero
-            If cboDosingChem.Text = "None" Then MsgBox("The dosing chemical must be chosen first.")
+            If cboDosingChem.Text = sNone Then MsgBox("The dosing chemical must be chosen first.")
             txtAdjPh.Text = sNone
             oProject(cState.nCurrentCase).RO_System.Passes.Item(p).SideFeed.PH = 0.0#
             oProject(cState.nCurrentCase).RO_System.Passes.Item(p).SideFeed.Dosing_Chem.RName = ""
             oProject(cState.nCurrentCase).RO_System.Passes.Item(p).SideFeed.Dosing_Chem.ID = 0
             oProject(cState.nCurrentCase).RO_System.Passes.Item(p).SideFeed.Dosing_Amt.Value = 0.0#
-            cboDosingChem.Text = "None"
+            cboDosingChem.Text = sNone
         Else
             ' Accepted pH is above 0 and up to 14, so "7.5" is stored as 7.5. An entry of 0 or
             ' "15" clears the pH and the chemical.
