@@ -35,7 +35,7 @@ Public Class frmEvaMsg
             sMsg = sMsg & "There are a significant number of cost factors outside of RO element selection; EVA is a comparison tool only and is not a guarantee of actual capital or operating costs."
             sMsg = sMsg & vbCrLf
             sMsg = sMsg & vbCrLf
-            sMsg = sMsg & "DISCLAIMER:  NO WARRANTY, EXPRESSED OR IMPLIED, AND NO WARRANTY OF MERCHANTABILITY OR FITNESS, IS GIVEN.  Neither Silverlake Membranes Inc. nor Harbor Materials Group assume liability for results obtained or damages incurred from the application of this information.  Silverlake Membranes Inc. and Harbor Materials Group assume no liability, if, as a result of customer’s use of the ROSA membrane design software, the customer should be sued for alleged infringement of any patent not owned or controlled by the Silverlake Membranes Inc. nor Harbor Materials Group."
+            sMsg = sMsg & "DISCLAIMER:  NO WARRANTY, EXPRESSED OR IMPLIED, AND NO WARRANTY OF MERCHANTABILITY OR FITNESS, IS GIVEN.  Neither ZentaVik Corporation nor Contoso Materials Group assume liability for results obtained or damages incurred from the application of this information.  ZentaVik Corporation and Contoso Materials Group assume no liability, if, as a result of customer’s use of the ROSA membrane design software, the customer should be sued for alleged infringement of any patent not owned or controlled by the ZentaVik Corporation nor Contoso Materials Group."
         End If
         TextBox1.Text = sMsg
 
