@@ -89,4 +89,13 @@ Public Class FeedWaterTests
         Assert.Equal(0, RosaMain.EH.colMsg.Count)
     End Sub
 
+    <Fact>
+    Public Sub NewProjectReopensWithItsDosingChemical()
+        ' an opened case without its chemical checks an acid-lowered pH as if dosed with a base
+        CallForm("ResetProject")
+        Dim sFile As String = Path.Combine(sOutDir, "new.rosa")
+        Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
+        Assert.Equal("H2SO4", New clsGetProject().GetProject(sFile, f.ToolStripProgressBar1).Item("1").Dosing_Chem.RName)
+    End Sub
+
 End Class

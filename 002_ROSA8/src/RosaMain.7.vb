@@ -172,6 +172,7 @@ Partial Module RosaMain
                 oProjItem.Dosing_Chem.RName = "H2SO4"
             End If
         End If
+        oProjItem.Dosing_Chem.ID = goRosa.GetDescID(goDosingChems, oProjItem.Dosing_Chem.RName)
         If Not IsDBNull(gvarAcidAdd) Then
             oProjItem.AcidAdded.Value = gvarAcidAdd
         End If
