@@ -88,6 +88,15 @@ Public Class PassFlowTests
     End Sub
 
     <Fact>
+    Public Sub RunPutsTheDesignPassFeedBackInTheDisplayUnit()
+        f.cboUnits.SelectedIndex = 1
+        Dim dFeed As Double = CurrentCase().RO_System.Passes(1).feed_stream.Flow.Value
+        ClickTab(4)
+        Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
+        Assert.Equal(dFeed, CurrentCase().RO_System.Passes(1).feed_stream.Flow.Value, 6)
+    End Sub
+
+    <Fact>
     Public Sub MetricCostSheetTakesEnergyPerCubicMetre()
         ClickTab(4)
         ClickTab(5)

@@ -209,8 +209,14 @@ Public Class clsRunCalcs
             Next
         End If
         RosaMain.ConvUnitBackFromCalc(oProject, iCase, False)
+        ' The design's pass 1 feeds, taken in gpm for the engine, are put back in the display unit.
+        dblStageFeed = RosaMain.goRosa.ConvertUnit(oProject.Flow_Unit_Idx, cROSAMain.QtyType.flowunit, dblStageFeed, 1, "RunCalcs")
+        dblConcFlow = RosaMain.goRosa.ConvertUnit(oProject.Flow_Unit_Idx, cROSAMain.QtyType.flowunit, dblConcFlow, 1, "RunCalcs")
         ' Restore the values of stage 1 permeate flow rate, system recovery, and total permeate flow
         If (cState.bPermeateSplit And Not cState.bPermeateSplitComputed) Then
+            ' This run makes no report: the design's pass 1 feeds come back at once.
+            oProject(iCase).RO_System.Passes(1).feed_stream.Flow.Value = dblStageFeed
+            oProject(iCase).RO_System.Passes(1).Stages(1).feed_stream.Flow.Value = dblConcFlow
             If oProject(iCase).RO_System.Passes(1).Stages(1).BoosterPump.Pressure.Value > 0.0# Then
                 ' The percent is multiplied as stored, with no division by 100. For example,
                 ' permeate 100 at 0.25 gives 25.
