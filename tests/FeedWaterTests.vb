@@ -35,10 +35,18 @@ Public Class FeedWaterTests
     Public Sub AdjustedFeedCO3RowFollowsTheDosingPh()
         EnterFeed()
         ClickTab(2)
+        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim r As DataRow
+        ' at the feed's own pH nothing is dosed: the adjusted feed's carbonates are the feed's
+        f.txtScalePh.Text = CStr(CurrentCase().WaterFed.pH)
+        CallForm("CalcScalePh")
+        For Each sRow As String In {"CO3 (mg/l)", "CO2 (mg/l)"}
+            r = oGrid.ScalingTable.Rows.Cast(Of DataRow).First(Function(x) CStr(x(0)) = sRow)
+            Assert.Equal(CDbl(r(1)), CDbl(r(2)), 2)
+        Next
         f.txtScalePh.Text = "6.5"
         CallForm("CalcScalePh")
-        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
-        Dim r As DataRow = oGrid.ScalingTable.Rows.Cast(Of DataRow).First(Function(x) CStr(x(0)) = "CO3 (mg/l)")
+        r = oGrid.ScalingTable.Rows.Cast(Of DataRow).First(Function(x) CStr(x(0)) = "CO3 (mg/l)")
         Dim oAdj As cWater = CurrentCase().Fed_Adjusted
         Assert.Equal(6.5, oAdj.pH)
         Assert.Equal(oAdj.Impurities(oAdj.fdSoluteIndex("CO3")).Concentration.Value.ToString("0.000"), CStr(r(2)))

@@ -145,11 +145,11 @@ eh:
         oA.Temperature.Value = TempC
         dSum0 = priSumConc(oProjItem.WaterFed)
 
-        ' Carbonate constants at the temperature (Harned and co-workers): pK1 6.35, pK2 10.33 and
-        ' pKw 14.00 at 25 degrees C.
+        ' Carbonate constants of the water at its temperature and ionic strength, as the feed's own
+        ' carbonates are balanced (cWater.CalcGasEquilibrium); pKw 14.00 at 25 degrees C.
         dTK = TempC + 273.15
-        K1 = 10 ^ -(3404.71 / dTK + 0.032786 * dTK - 14.8435)
-        K2 = 10 ^ -(2902.39 / dTK + 0.02379 * dTK - 6.498)
+        K1 = 10 ^ -oA.pKaH2CO3()
+        K2 = 10 ^ -oA.pKaHCO3()
         Kw = 10 ^ -(4470.99 / dTK - 6.0875 + 0.01706 * dTK)
         h0 = 10 ^ -oA.pH
         h = 10 ^ -dPh

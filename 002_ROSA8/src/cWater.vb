@@ -634,7 +634,7 @@ ErrHand:
     ''' <summary>
     ''' Engine Stream.pKaHCO3 (second carbonic acid constant, OH left out of the ionic strength).
     ''' </summary>
-    Private Function pKaHCO3() As Double
+    Friend Function pKaHCO3() As Double
         Dim I_bicarb, A_HCO3, T_oC, T_K, I_eff As Double
         I_bicarb = priChargeSum(True) * 29.22
         T_oC = priTempC()
@@ -650,7 +650,7 @@ ErrHand:
     ''' <summary>
     ''' Engine Stream.pKaH2CO3 (first carbonic acid constant).
     ''' </summary>
-    Private Function pKaH2CO3() As Double
+    Friend Function pKaH2CO3() As Double
         Dim I_carbac, T_oC, T_K, A_H2CO3, I_eff As Double
         I_carbac = priChargeSum(False) * 29.22
         T_oC = priTempC()
