@@ -29,6 +29,10 @@ Public Class FeedWaterTests
         EnterFeed()
         Assert.True(CurrentCase().WaterFeeds(1).Equi_CO2 > 0)
         Assert.Equal(CurrentCase().WaterFeeds(1).Equi_CO2, CurrentCase().WaterFed.Equi_CO2)
+        ' the file holds no CO2: a reopened feed has it again
+        Dim sFile As String = Path.Combine(sOutDir, "co2.rosa")
+        Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
+        Assert.Equal(CurrentCase().WaterFed.Equi_CO2, New clsGetProject().GetProject(sFile, f.ToolStripProgressBar1).Item("1").WaterFed.Equi_CO2, 4)
     End Sub
 
     <Fact>

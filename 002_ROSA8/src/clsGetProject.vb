@@ -357,6 +357,11 @@ L0:
             ' of them.
             Call AssignStreamUnit2Proj(objProject.Item(CStr(lngCaseNumber)), objProject.Item(CStr(lngCaseNumber)).WaterFed)
 
+            ' The feeds' CO2 is not in the file: it goes with each feed's bicarbonate at its pH.
+            Dim nErr As Integer, sErr As String = ""
+            For Each oFeed As cWater In objProject.Item(CStr(lngCaseNumber)).WaterFeeds
+                oFeed.CalcGasEquilibrium(cWater.CalEquilibrium.calCOO, nErr, sErr, RosaMain.gdblTraceCarbonate, RosaMain.gdblTraceBicarbonate)
+            Next
             ' The mixture is calculated last, once concentrations and units are in place.
             objProject.Item(CStr(lngCaseNumber)).CalWaterMixture("cROSAMain:priGetProjCases")
 
