@@ -7,21 +7,51 @@ Public Class FeedWaterTests
     Inherits MainWindowTest
 
     <Fact>
-    Public Sub FeedStreamSpinnerAddsAndRemovesFeedsOncePerChange()
+    Public Sub FeedStreamSpinnerPromptsOnceThePressIsOverAndAddsOrRemovesOneFeed()
         f.udFeedStreams.Enabled = True
-        ' the prompt to add a feed appears and, answered No, the count goes back
-        f.udFeedStreams.Value = 2
-        Assert.Contains("ADD WATER", sCaptions)
+        ' an arrow steps the spinner on mouse-down: the prompt comes after it, once, and No puts the count back
+        f.udFeedStreams.UpButton()
+        Assert.DoesNotContain("ADD WATER", sCaptions)
+        Pump()
+        Assert.Single(sCaptions.Where(Function(s) s = "ADD WATER"))
         Assert.Equal(1, CurrentCase().WaterFeeds.Count)
         Assert.Equal(1D, f.udFeedStreams.Value)
-        ' three feeds made by hand: one step down removes one feed, the Click after it none
+        ' Yes, then Cancel in the percentage box: the count goes back as well
+        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes))
+        f.udFeedStreams.UpButton()
+        Pump()
+        Assert.Contains("NEW FEED", sCaptions)
+        Assert.Equal(1, CurrentCase().WaterFeeds.Count)
+        Assert.Equal(1D, f.udFeedStreams.Value)
+        ' three feeds made by hand: one step down removes one feed
         CallForm("AddWater2Feeds", "", 0.3)
         CallForm("AddWater2Feeds", "", 0.2)
         f.udFeedStreams.Value = 3
-        Assert.Equal(3, CurrentCase().WaterFeeds.Count)
-        f.udFeedStreams.Value = 2
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.udFeedStreams, {EventArgs.Empty})
+        f.udFeedStreams.DownButton()
+        Pump()
         Assert.Equal(2, CurrentCase().WaterFeeds.Count)
+    End Sub
+
+    <Fact>
+    Public Sub FeedAddedWithoutItsIonsHasTheDefaultPhAndDilutesTheMix()
+        EnterFeed()
+        f.txtFeedPh.Text = "7.0"
+        CallForm("UpdateFeedPH")
+        Dim dTDS As Double = CurrentCase().WaterFed.TDS.Value
+        For Each sAnswer As KeyValuePair(Of String, Action(Of Form)) In {
+            New KeyValuePair(Of String, Action(Of Form))("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes),
+            New KeyValuePair(Of String, Action(Of Form))("NEW FEED", Sub(o) o.DialogResult = DialogResult.OK),
+            New KeyValuePair(Of String, Action(Of Form))("WATER CONCENTRATION", Sub(o) o.DialogResult = DialogResult.No)}
+            qAnswers.Enqueue(sAnswer)
+        Next
+        f.udFeedStreams.UpButton()
+        Pump()
+
+        ' 10 % of an empty feed at pH 7.6: it dilutes the mix and brings no acid
+        Assert.Equal(7.6, CurrentCase().WaterFeeds(2).pH)
+        Assert.InRange(CurrentCase().WaterFed.pH, 7.0, 7.6)
+        Assert.InRange(CurrentCase().WaterFed.Equi_CO2 / (0.9 * CurrentCase().WaterFeeds(1).Equi_CO2), 0.999, 1.001)
+        Assert.InRange(CurrentCase().WaterFed.TDS.Value / (0.9 * dTDS), 0.999, 1.001)
     End Sub
 
     <Fact>
@@ -55,6 +85,19 @@ Public Class FeedWaterTests
         Assert.Equal(6.5, oAdj.pH)
         Assert.Equal(oAdj.Impurities(oAdj.fdSoluteIndex("CO3")).Concentration.Value.ToString("0.000"), CStr(r(2)))
         Assert.True(CDbl(r(2)) < CDbl(r(1)) / 5)
+    End Sub
+
+    <Fact>
+    Public Sub ScalingTabShowsAFeedGivenOnlyByItsTds()
+        f.cboWater.SelectedIndex = 1
+        f.txtFeedTDS.Text = "1500"
+        CallForm("UpdateFeedTDS")
+        f.txtFeedPh.Text = "7.3"
+        CallForm("UpdateFeedPH")
+        ClickTab(2)
+        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Assert.Equal("7.3", CStr(oGrid.ScalingTable.Rows(0)(1)))
+        Assert.Equal(1500.0, CDbl(oGrid.ScalingTable.Rows(3)(1)))
     End Sub
 
     <Fact>

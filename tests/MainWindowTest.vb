@@ -16,6 +16,8 @@ Public MustInherit Class MainWindowTest
     Protected ReadOnly sOutDir As String = Path.Combine(Path.GetTempPath(), "MainWindowTest" & Guid.NewGuid().ToString("N"))
     ' closes the dialogs that open on the way; a test that answers a dialog itself stops it meanwhile
     Protected ReadOnly tClose As New Timer With {.Interval = 100}
+    ' answers that tClose gives, in turn, to the dialogs of these captions instead of closing them
+    Protected ReadOnly qAnswers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
     Private ReadOnly sCopied As New List(Of String)
     Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
     Private ReadOnly bMadeTemp As Boolean = Not Directory.Exists(sTempDir)
@@ -38,7 +40,11 @@ Public MustInherit Class MainWindowTest
                                     For Each o As Form In Application.OpenForms.Cast(Of Form).ToList()
                                         If Not TypeOf o Is frmNewMain AndAlso Not TypeOf o Is frmReport AndAlso Not TypeOf o Is frmBatchOutput Then
                                             sCaptions.Add(o.Text)
-                                            o.Close()
+                                            If qAnswers.Count > 0 AndAlso qAnswers.Peek().Key = o.Text Then
+                                                qAnswers.Dequeue().Value.Invoke(o)
+                                            Else
+                                                o.Close()
+                                            End If
                                         End If
                                     Next
                                 End Sub
@@ -67,6 +73,14 @@ Public MustInherit Class MainWindowTest
         Next
         If bMadeTemp Then Directory.Delete(sTempDir, True)
         Directory.Delete(sOutDir, True)
+    End Sub
+
+    ''' <summary>Lets the timers run, as the message loop does between a user's clicks.</summary>
+    Protected Sub Pump()
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
     End Sub
 
     Protected Function CallForm(ByVal sName As String, ByVal ParamArray args() As Object) As Object

@@ -24,10 +24,10 @@ Partial Public Class frmNewMain
             intRes = MsgBox("Do you want to add another feed to the system?", MsgBoxStyle.YesNo, "ADD WATER")
             If intRes = MsgBoxResult.Yes Then
                 ' Entries outside 0 to 100 prompt again; a non-numeric entry, including Cancel,
-                ' leaves without adding a feed.
+                ' leaves without adding a feed and puts the previous number back, as No does.
                 Do While IsNothing(vPct) Or (CInt(vPct) > 100 Or CInt(vPct) <= 0)
                     vPct = InputBox("Enter feed percentage.", "NEW FEED", 10)
-                    If Not (IsNumeric(vPct)) Then Exit Sub
+                    If Not (IsNumeric(vPct)) Then udFeedStreams.Value = nOldTot : Exit Sub
                     sPct = CDbl(vPct) / 100
                 Loop
                 ' The answer is asked for before the feed exists; the copy below goes from the
@@ -270,6 +270,8 @@ L0:
             ' One above the highest existing FeedNum, so the string key stays unique even after
             ' feeds have been removed.
             .FeedNum = cMaxFeedNo + 1
+            ' The pH given to a feed without one, so an empty feed dilutes the mix and brings no acid.
+            .pH = 7.6
             .Water_Type = WTyp
             ' A non-numeric temperature box leaves the loaded temperature unchanged.
             If IsNumeric(Me.txtFeedTemp.Text) Then

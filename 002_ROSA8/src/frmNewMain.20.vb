@@ -321,9 +321,11 @@ ErrHandler:
                 If bDone Then Exit Sub
             End If
 
-            ' Scaling needs entered ions with carbonate and a feed TDS (ChkScaling).
+            ' Scaling needs entered ions with carbonate and a feed TDS (ChkScaling); without it
+            ' the grid still shows the current feed.
             If Not mblnEnableScaling Or Not .EnterIons Then
                 lblScalingInfo.Visible = False
+                LoadScalingConc2Grid(oProject.Item(cState.nCurrentCase), "frmMain:Scaling")
                 Exit Sub
             End If
 

@@ -539,11 +539,21 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' A new count that differs from the case's feeds calls UpdateFeedStreams. Setting Value in
-    ''' code to the case's own count, as DisplayProjCaseData does, therefore changes nothing.
+    ''' A new count that differs from the case's feeds calls UpdateFeedStreams once the press of
+    ''' the arrow is over: the spinner steps on mouse-down, and a prompt opened then would take the
+    ''' release and leave the spinner's repeat stepping. Setting Value in code to the case's own
+    ''' count, as DisplayProjCaseData does, therefore changes nothing.
     ''' </summary>
     Private Sub udFeedStreams_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles udFeedStreams.ValueChanged
         If Not bFormLoaded Then Exit Sub
+        tmrFeedStreams.Start()
+    End Sub
+
+    Private WithEvents tmrFeedStreams As New Timer With {.Interval = 50}
+
+    Private Sub tmrFeedStreams_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrFeedStreams.Tick
+        If Control.MouseButtons <> MouseButtons.None Then Exit Sub
+        tmrFeedStreams.Stop()
         If udFeedStreams.Value <> oProject(cState.nCurrentCase).WaterFeeds.Count Then Me.UpdateFeedStreams()
     End Sub
 
