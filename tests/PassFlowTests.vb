@@ -69,6 +69,38 @@ Public Class PassFlowTests
         Assert.Equal(4.5, StreamFlow("Permeate split \(front\)", "S"), 2)
         Assert.Equal(10.5, StreamFlow("Feed to stage 1", "3A"), 2)
         Assert.Equal(12.9, CDbl(Regex.Match(Overview(), "Total system product</th><td class=""n"">([\d.]+)").Groups(1).Value), 1)
+        ' the cost sheet reads the split run's pump power and specific energy, which its report shows
+        Dim mPower As MatchCollection = Regex.Matches(Overview(), "Power</th><td class=""n"">([\d.]+)")
+        Dim mEnergy As MatchCollection = Regex.Matches(Overview(), "Specific energy</th><td class=""n"">([\d.]+)")
+        For i As Integer = 1 To 2
+            Assert.Equal(CDbl(mPower(i - 1).Groups(1).Value), CurrentCase().RO_System.Passes(i).Pump.PumpPower.Value, 2)
+            Assert.Equal(CDbl(mEnergy(i - 1).Groups(1).Value), CurrentCase().RO_System.Passes(i).SpecificEnergy, 2)
+        Next
+        ' a second split run heads the booster column with its unit
+        ClickTab(3)
+        cState.bPermeateSplit = True
+        ClickTab(4)
+        cState.bPermeateSplit = False
+        Assert.Contains("Booster pressure (psig)", File.ReadAllText(Path.Combine(sOutDir, "MyProject01Detail.html")))
+    End Sub
+
+    <Fact>
+    Public Sub FlowCalculatorSetsTheSystemRecoveryFromTheFinalPermeate()
+        ' the flow calculator as a user fills it: 64 gpm, 70 % and 85 % locked, 25 % split off
+        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("Two-Pass Flow Calculator",
+            Sub(o)
+                With CType(o, frmCokerCalc)
+                    .chkLockP1F.Checked = True : .chkLockP1R.Checked = True : .chkLockP2R.Checked = True
+                    .txtP1Feed.Text = "64" : .txtP1Rec.Text = "70" : .txtP2Rec.Text = "85" : .txtP1PermSplit.Text = "25"
+                    .btnUpdate.PerformClick()
+                    .btnClose.PerformClick()
+                End With
+            End Sub))
+        CallForm("InvokeCokerCalc")
+        ' 64 x 0.7 = 44.8, of which 11.2 is split off and 33.6 x 0.85 = 28.56 comes from pass 2
+        Assert.Equal(39.76, CurrentCase().RO_System.permeate_stream.Flow.Value, 2)
+        Assert.Equal(39.76 / 64, CurrentCase().RO_System.Recovery, 4)
+        Assert.Equal("62.1 %", f.lblSysRecoveryData.Text)
     End Sub
 
     <Fact>

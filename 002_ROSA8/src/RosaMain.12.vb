@@ -42,6 +42,9 @@ Partial Module RosaMain
         oTarget.ID = oSrc.ID
         oTarget.Stage_Name = oSrc.Stage_Name
         oTarget.BoosterPump.Efficiency = oSrc.BoosterPump.Efficiency
+        oTarget.BoosterPump.Pressure.Value = oSrc.BoosterPump.Pressure.Value
+        oTarget.BoosterPump.Pressure.Unit_Index = oSrc.BoosterPump.Pressure.Unit_Index
+        oTarget.BoosterPump.Pressure.Unit = oSrc.BoosterPump.Pressure.Unit
         oTarget.BackPressure.Unit_Index = oSrc.BackPressure.Unit_Index
         oTarget.BackPressure.Unit = oSrc.BackPressure.Unit
         oTarget.BackPressure.CV = oSrc.BackPressure.CV

@@ -149,6 +149,12 @@ ErrorHandler:
             ' restored passes, so the restore does not bring back the pre-run values.
             nWaterType1 = CShort(oProject(cState.nCurrentCase).RO_System.Passes(1).feed_stream.Water_Type_ID)
             nWaterType2 = CShort(oProject(cState.nCurrentCase).RO_System.Passes(2).feed_stream.Water_Type_ID)
+            ' So are the pump power and specific energy of the split run, whose report is made and
+            ' which the cost sheet reads.
+            For i = 1 To 2
+                PassClone(i).Pump.PumpPower.Value = oProject(cState.nCurrentCase).RO_System.Passes(i).Pump.PumpPower.Value
+                PassClone(i).SpecificEnergy = oProject(cState.nCurrentCase).RO_System.Passes(i).SpecificEnergy
+            Next
             ' Pass 2 is removed before pass 1 because Collection indexes shift on removal;
             ' removing 1 first would turn the old pass 2 into index 1 and make Remove(2) fail.
             oProject(cState.nCurrentCase).RO_System.Passes.Remove(2)
