@@ -50,6 +50,31 @@ Public Class CaseSaveTests
         Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
     End Sub
 
+    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    <Fact>
+    Public Sub FailedSaveAsKeepsTheProjectsNameAndFolder()
+        EnterFeed()
+        ' the reports follow the project's folder
+        cState.bSaveOutputFilesInDefaultFolder = False
+        cState.bSaveOutputFilesInSameAsInputFileFolder = True
+        cState.sCurrentTargetInputFolder = sOutDir
+        ' File > Save As into a folder that doesn't exist
+        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("Save As",
+            Sub(o)
+                AllControls(o).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Path.Combine(sOutDir, "nosuch", "wrongA.rosa")
+                AllControls(o).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+            End Sub))
+        f.mnuSaveAs.PerformClick()
+
+        Assert.Contains("Rosa File Manager", sCaptions)
+        Assert.Equal("MyProject", Project().Proj_Name)
+        ClickTab(4)
+        Assert.True(File.Exists(Path.Combine(sOutDir, "MyProject01Overview.html")))
+    End Sub
+
     <Fact>
     Public Sub ManageCasesShowsTheCaseNowAtTheCurrentPlace()
         f.btnAddCase.PerformClick()

@@ -234,6 +234,10 @@ ErrorHandler:
 
         If odoSave.ShowDialog() = DialogResult.OK Then
 
+            ' A save that fails puts the name and folders back.
+            Dim sOldName As String = oProject.Proj_Name
+            Dim sOldInputFolder As String = cState.sCurrentTargetInputFolder
+            Dim sOldOutputFolder As String = cState.sCurrentTargetOutputFolder
             'determine folder name from user input
             nLen = odoSave.FileName.Length
             ' Example: "C:\Data\Plant A.rosa" has its last backslash at 7, giving folder
@@ -273,6 +277,9 @@ ErrorHandler:
             Else
                 strMsg = "The file could not be saved. Please be sure you have write permissions on the target folder."
                 MessageBox.Show(strMsg, "Rosa File Manager", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                oProject.Proj_Name = sOldName
+                cState.sCurrentTargetInputFolder = sOldInputFolder
+                cState.sCurrentTargetOutputFolder = sOldOutputFolder
             End If
 
         End If
