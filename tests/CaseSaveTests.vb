@@ -62,11 +62,11 @@ Public Class CaseSaveTests
         cState.bSaveOutputFilesInSameAsInputFileFolder = True
         cState.sCurrentTargetInputFolder = sOutDir
         ' File > Save As into a folder that doesn't exist
-        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("Save As",
+        Answer("Save As",
             Sub(o)
                 AllControls(o).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Path.Combine(sOutDir, "nosuch", "wrongA.rosa")
                 AllControls(o).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-            End Sub))
+            End Sub)
         f.mnuSaveAs.PerformClick()
 
         Assert.Contains("Rosa File Manager", sCaptions)

@@ -17,7 +17,7 @@ Public Class FeedWaterTests
         Assert.Equal(1, CurrentCase().WaterFeeds.Count)
         Assert.Equal(1D, f.udFeedStreams.Value)
         ' Yes, then Cancel in the percentage box: the count goes back as well
-        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes))
+        Answer("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes)
         f.udFeedStreams.UpButton()
         Pump()
         Assert.Contains("NEW FEED", sCaptions)
@@ -38,12 +38,9 @@ Public Class FeedWaterTests
         f.txtFeedPh.Text = "7.0"
         CallForm("UpdateFeedPH")
         Dim dTDS As Double = CurrentCase().WaterFed.TDS.Value
-        For Each sAnswer As KeyValuePair(Of String, Action(Of Form)) In {
-            New KeyValuePair(Of String, Action(Of Form))("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes),
-            New KeyValuePair(Of String, Action(Of Form))("NEW FEED", Sub(o) o.DialogResult = DialogResult.OK),
-            New KeyValuePair(Of String, Action(Of Form))("WATER CONCENTRATION", Sub(o) o.DialogResult = DialogResult.No)}
-            qAnswers.Enqueue(sAnswer)
-        Next
+        Answer("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes)
+        Answer("NEW FEED", Sub(o) o.DialogResult = DialogResult.OK)
+        Answer("WATER CONCENTRATION", Sub(o) o.DialogResult = DialogResult.No)
         f.udFeedStreams.UpButton()
         Pump()
 

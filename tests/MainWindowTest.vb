@@ -17,7 +17,7 @@ Public MustInherit Class MainWindowTest
     ' closes the dialogs that open on the way; a test that answers a dialog itself stops it meanwhile
     Protected ReadOnly tClose As New Timer With {.Interval = 100}
     ' answers that tClose gives, in turn, to the dialogs of these captions instead of closing them
-    Protected ReadOnly qAnswers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+    Private ReadOnly qAnswers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
     Private ReadOnly sCopied As New List(Of String)
     Private ReadOnly sTempDir As String = Path.Combine(Application.StartupPath, "temp")
     Private ReadOnly bMadeTemp As Boolean = Not Directory.Exists(sTempDir)
@@ -73,6 +73,11 @@ Public MustInherit Class MainWindowTest
         Next
         If bMadeTemp Then Directory.Delete(sTempDir, True)
         Directory.Delete(sOutDir, True)
+    End Sub
+
+    ''' <summary>The next dialog of this caption gets this answer from tClose.</summary>
+    Protected Sub Answer(ByVal sCaption As String, ByVal aAnswer As Action(Of Form))
+        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))(sCaption, aAnswer))
     End Sub
 
     ''' <summary>Lets the timers run, as the message loop does between a user's clicks.</summary>

@@ -87,7 +87,7 @@ Public Class PassFlowTests
     <Fact>
     Public Sub FlowCalculatorSetsTheSystemRecoveryFromTheFinalPermeate()
         ' the flow calculator as a user fills it: 64 gpm, 70 % and 85 % locked, 25 % split off
-        qAnswers.Enqueue(New KeyValuePair(Of String, Action(Of Form))("Two-Pass Flow Calculator",
+        Answer("Two-Pass Flow Calculator",
             Sub(o)
                 With CType(o, frmCokerCalc)
                     .chkLockP1F.Checked = True : .chkLockP1R.Checked = True : .chkLockP2R.Checked = True
@@ -95,7 +95,7 @@ Public Class PassFlowTests
                     .btnUpdate.PerformClick()
                     .btnClose.PerformClick()
                 End With
-            End Sub))
+            End Sub)
         CallForm("InvokeCokerCalc")
         ' 64 x 0.7 = 44.8, of which 11.2 is split off and 33.6 x 0.85 = 28.56 comes from pass 2
         Assert.Equal(39.76, CurrentCase().RO_System.permeate_stream.Flow.Value, 2)
