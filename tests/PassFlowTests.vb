@@ -28,6 +28,15 @@ Public Class PassFlowTests
         Return CDbl(Regex.Match(Overview(), "<td>" & sName & "</td><td>" & sId & "\W*</td><td class=""n"">([\d.]+)</td>").Groups(1).Value)
     End Function
 
+    ''' <summary>Column B of the cost sheet's row whose column A starts with sLabel.</summary>
+    Private Function SheetValue(ByVal sLabel As String) As Double
+        Dim oSheet As FarPoint.Win.Spread.SheetView = f.FpSpread1.Sheets(0)
+        For r As Integer = 0 To oSheet.RowCount - 1
+            If oSheet.Cells(r, 0).Text.StartsWith(sLabel) Then Return CDbl(oSheet.Cells(r, 1).Value)
+        Next
+        Throw New ArgumentException(sLabel)
+    End Function
+
     <Fact>
     Public Sub MaxPassRecycleRunBalancesThePassFeedAndDrawsTheDiagram()
         f.chkRecirc2.Checked = True
@@ -76,6 +85,15 @@ Public Class PassFlowTests
             Assert.Equal(CDbl(mPower(i - 1).Groups(1).Value), CurrentCase().RO_System.Passes(i).Pump.PumpPower.Value, 2)
             Assert.Equal(CDbl(mEnergy(i - 1).Groups(1).Value), CurrentCase().RO_System.Passes(i).SpecificEnergy, 2)
         Next
+        ' pass 2 keeps the split design's feed, and the cost sheet shows the split run's pressures
+        Assert.Equal(10.5, CurrentCase().RO_System.Passes(2).feed_stream.Flow.Value, 2)
+        ClickTab(5)
+        Dim mFeedP As MatchCollection = Regex.Matches(Overview(), "Feed pressure</th><td class=""n"">([\d.]+)")
+        For i As Integer = 1 To 2
+            Dim sConcP As String = Regex.Match(Overview(), "<td>Concentrate</td><td>" & If(i = 1, "5", "5A") & "\W*</td><td class=""n"">[\d.]+</td><td class=""n"">([\d.]+)").Groups(1).Value
+            Assert.Equal(CDbl(mFeedP(i - 1).Groups(1).Value), SheetValue("Pass " & i & " feed pressure"), 2)
+            Assert.Equal(CDbl(sConcP), SheetValue("Pass " & i & " concentrate pressure"), 2)
+        Next
         ' a second split run heads the booster column with its unit
         ClickTab(3)
         cState.bPermeateSplit = True
@@ -85,7 +103,7 @@ Public Class PassFlowTests
     End Sub
 
     <Fact>
-    Public Sub FlowCalculatorSetsTheSystemRecoveryFromTheFinalPermeate()
+    Public Sub FlowCalculatorAndReopeningSetTheSystemRecoveryFromTheFinalPermeate()
         ' the flow calculator as a user fills it: 64 gpm, 70 % and 85 % locked, 25 % split off
         Answer("Two-Pass Flow Calculator",
             Sub(o)
@@ -101,6 +119,24 @@ Public Class PassFlowTests
         Assert.Equal(39.76, CurrentCase().RO_System.permeate_stream.Flow.Value, 2)
         Assert.Equal(39.76 / 64, CurrentCase().RO_System.Recovery, 4)
         Assert.Equal("62.1 %", f.lblSysRecoveryData.Text)
+        ' and so it reads again after a save and reopening
+        Dim sFile As String = Path.Combine(sOutDir, "split.rosa")
+        Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
+        CallForm("OpenByIcon", "ROSA8.exe """ & sFile & """")
+        Assert.Equal(39.76, CurrentCase().RO_System.permeate_stream.Flow.Value, 2)
+        Assert.Equal(39.76 / 64, CurrentCase().RO_System.Recovery, 4)
+        Assert.Equal("62.1 %", f.lblSysRecoveryData.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ScalingRecoveryOnTwoPassesSetsTheSystemRecoveryFromPass2()
+        ClickTab(2)
+        f.txtScalingRecovery.Text = "60"
+        CallForm("UpdateScalingRecovery")
+        ' 30 gpm at 60 % gives pass 2 a feed of 18 gpm; the system's permeate is pass 2's
+        Dim dPerm2 As Double = 18 * CurrentCase().RO_System.Passes(2).Recovery
+        Assert.Equal(dPerm2, CurrentCase().RO_System.permeate_stream.Flow.Value, 6)
+        Assert.Equal(dPerm2 / 30, CurrentCase().RO_System.Recovery, 6)
     End Sub
 
     <Fact>

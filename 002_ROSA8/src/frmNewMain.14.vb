@@ -149,11 +149,13 @@ ErrorHandler:
             ' restored passes, so the restore does not bring back the pre-run values.
             nWaterType1 = CShort(oProject(cState.nCurrentCase).RO_System.Passes(1).feed_stream.Water_Type_ID)
             nWaterType2 = CShort(oProject(cState.nCurrentCase).RO_System.Passes(2).feed_stream.Water_Type_ID)
-            ' So are the pump power and specific energy of the split run, whose report is made and
-            ' which the cost sheet reads.
+            ' So are the pump power, specific energy and feed and concentrate pressures of the split
+            ' run, whose report is made and which the cost sheet reads.
             For i = 1 To 2
                 PassClone(i).Pump.PumpPower.Value = oProject(cState.nCurrentCase).RO_System.Passes(i).Pump.PumpPower.Value
                 PassClone(i).SpecificEnergy = oProject(cState.nCurrentCase).RO_System.Passes(i).SpecificEnergy
+                PassClone(i).Stages(1).PressureVessels(1).feed_stream.Pressure.Value = oProject(cState.nCurrentCase).RO_System.Passes(i).Stages(1).PressureVessels(1).feed_stream.Pressure.Value
+                PassClone(i).Concentrate_Stream.Pressure.Value = oProject(cState.nCurrentCase).RO_System.Passes(i).Concentrate_Stream.Pressure.Value
             Next
             ' Pass 2 is removed before pass 1 because Collection indexes shift on removal;
             ' removing 1 first would turn the old pass 2 into index 1 and make Remove(2) fail.
@@ -256,6 +258,8 @@ ErrorHandler:
         oProject(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value = dRearFeed * dRecovery
         oProject(cState.nCurrentCase).RO_System.Passes(2).Concentrate_Stream.Flow.Value = dRearFeed - oProject(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value
         oProject(cState.nCurrentCase).RO_System.Passes(2).feed_stream.Flow.Value = dRearFeed
+        ' The copy put back after the split run keeps this feed, not the whole pass 1 permeate of the first run.
+        PassClone(2).feed_stream.Flow.Value = dRearFeed
         ' Must follow the flow updates above, since the set point is worked out from them.
         oProject(cState.nCurrentCase).RO_System.Passes(2).CalcPumpSetPoint()
         If bMoreStages Then

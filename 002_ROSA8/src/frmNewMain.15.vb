@@ -589,9 +589,6 @@ ErrHandler:
 
             oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = CokerCalcForm.dBlendFlow
             oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Value = CokerCalcForm.dFinalPerm
-            ' The system recovery follows the final permeate over the raw feed (39.76 / 64 gives
-            ' 62.1 %), as for a single pass; ChangePassFlow took the permeate of the pass it changed.
-            oProject(cState.nCurrentCase).RO_System.Recovery = CokerCalcForm.dFinalPerm / oProject(cState.nCurrentCase).RO_System.feed_stream.Flow.Value
 
             Call UpdateSystemValues()
 

@@ -245,7 +245,8 @@ bad:
                 dblNewF = 0.0#
             End If
 
-            dblRe = oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngPassNum).permeate_stream.Flow.Value
+            ' The system permeate is the last pass's permeate plus the permeate split, whichever pass changed.
+            dblRe = oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(lngNumPasses).permeate_stream.Flow.Value + oProject.Item(CStr(cState.nCurrentCase)).RO_System.Passes.Item(1).PermeateSplitFlow.Value
             ChangeSystemPerm(dblRe + dblNewF, "frmMain:ChangePassFlow")
 
             'reset system value.
