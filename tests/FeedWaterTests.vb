@@ -95,6 +95,32 @@ Public Class FeedWaterTests
         Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
         Assert.Equal("7.3", CStr(oGrid.ScalingTable.Rows(0)(1)))
         Assert.Equal(1500.0, CDbl(oGrid.ScalingTable.Rows(3)(1)))
+        ' the ionic strength is the NaCl's: 1500 / 58.443 mmol/l, then 900 / 58.443
+        Assert.Equal("0.026", CStr(oGrid.ScalingTable.Rows(4)(1)))
+        f.txtFeedTDS.Text = "900"
+        CallForm("UpdateFeedTDS")
+        ClickTab(2)
+        Assert.Equal("0.015", CStr(oGrid.ScalingTable.Rows(4)(1)))
+    End Sub
+
+    <Fact>
+    Public Sub MixOfFeedsShowsItsOwnSaturations()
+        EnterFeed()
+        Answer("ADD WATER", Sub(o) o.DialogResult = DialogResult.Yes)
+        Answer("NEW FEED", Sub(o) o.DialogResult = DialogResult.OK)
+        Answer("WATER CONCENTRATION", Sub(o) o.DialogResult = DialogResult.No)
+        f.udFeedStreams.UpButton()
+        Pump()
+        ClickTab(2)
+        f.rbNoChem.Checked = True
+        ' with nothing dosed, the mix's saturations are the adjusted feed's
+        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim rSat As List(Of DataRow) = oGrid.ScalingTable.Rows.Cast(Of DataRow).Where(Function(x) CStr(x(0)).Contains("Saturation")).ToList()
+        Assert.Equal(6, rSat.Count)
+        Assert.True(CDbl(rSat(0)(1)) > 0)
+        For Each r As DataRow In rSat
+            Assert.Equal(CStr(r(2)), CStr(r(1)))
+        Next
     End Sub
 
     <Fact>

@@ -1074,11 +1074,12 @@ eh:
             End If
 
             ' TDS is zeroed and then recomputed by Rebalance, which runs only on a non-empty
-            ' solute list.
+            ' solute list; the equivalents, which the saturations read, follow the mixed solutes.
             mvarWaterFed.TDS.Value = 0
             If mvarWaterFed.Impurities.Count > 0 Then
                 'Rebalance water
                 mvarWaterFed.Rebalance("cROSAProjItem:CalWaterMixture")
+                mvarWaterFed.CalEquivConc()
             End If
 
         End If

@@ -392,6 +392,7 @@ L0:
             ' typed TDS is ignored.
             If oProject(cState.nCurrentCase).EnterIons = False Then
                 oProject(cState.nCurrentCase).WaterFed.TDS.Value = dblTDS
+                oProject(cState.nCurrentCase).WaterFed.IonStrength = 0
                 LoadIonsFromTDS(dblTDS)
                 LoadCalIonConc2Grid(oProject(cState.nCurrentCase).WaterFed, "frmMain:txtTDS_KeyPress")
                 LoadTotalIons()
