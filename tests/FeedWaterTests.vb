@@ -6,6 +6,11 @@
 Public Class FeedWaterTests
     Inherits MainWindowTest
 
+    ''' <summary>The Scaling tab's grid of the Feed, Adj. Feed and Concentrate columns.</summary>
+    Private Function ScalingGrid() As clsScalingTable
+        Return CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+    End Function
+
     <Fact>
     Public Sub FeedStreamSpinnerPromptsOnceThePressIsOverAndAddsOrRemovesOneFeed()
         f.udFeedStreams.Enabled = True
@@ -66,7 +71,7 @@ Public Class FeedWaterTests
     Public Sub AdjustedFeedCO3RowFollowsTheDosingPh()
         EnterFeed()
         ClickTab(2)
-        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim oGrid As clsScalingTable = ScalingGrid()
         Dim r As DataRow
         ' at the feed's own pH nothing is dosed: the adjusted feed's carbonates are the feed's
         f.txtScalePh.Text = CStr(CurrentCase().WaterFed.pH)
@@ -92,7 +97,7 @@ Public Class FeedWaterTests
         f.txtFeedPh.Text = "7.3"
         CallForm("UpdateFeedPH")
         ClickTab(2)
-        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim oGrid As clsScalingTable = ScalingGrid()
         Assert.Equal("7.3", CStr(oGrid.ScalingTable.Rows(0)(1)))
         Assert.Equal(1500.0, CDbl(oGrid.ScalingTable.Rows(3)(1)))
         ' the ionic strength is the NaCl's: 1500 / 58.443 mmol/l, then 900 / 58.443
@@ -114,7 +119,7 @@ Public Class FeedWaterTests
         ClickTab(2)
         f.rbNoChem.Checked = True
         ' with nothing dosed, the mix's saturations are the adjusted feed's
-        Dim oGrid As clsScalingTable = CType(GetType(frmNewMain).GetField("ScalingT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), clsScalingTable)
+        Dim oGrid As clsScalingTable = ScalingGrid()
         Dim rSat As List(Of DataRow) = oGrid.ScalingTable.Rows.Cast(Of DataRow).Where(Function(x) CStr(x(0)).Contains("Saturation")).ToList()
         Assert.Equal(6, rSat.Count)
         Assert.True(CDbl(rSat(0)(1)) > 0)
