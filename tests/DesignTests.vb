@@ -79,4 +79,38 @@ Public Class DesignTests
         Assert.Equal(0.7 * dPerm1, StreamFlow(s, "Feed to stage 1", "3A"), 1)
     End Sub
 
+    <Fact>
+    Public Sub BlendRowOfTheConfigurationTabAddsTheBlendToFeedAndPermeate()
+        EnterFeed()
+        ClickTab(3)
+        Dim dFeed As Double = CurrentCase().RO_System.feed_stream.Flow.Value
+        Dim dPerm As Double = CurrentCase().RO_System.permeate_stream.Flow.Value
+        f.chkBlendPerm.Checked = True
+        CallForm("chkBlendPerm_Click", f.chkBlendPerm, EventArgs.Empty)
+        f.txtBlendPermFlow.Text = "5"
+        CallForm("txtBlendPermFlow_Leave", f.txtBlendPermFlow, EventArgs.Empty)
+
+        ClickTab(4)
+
+        Dim s As String = File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html"))
+        Assert.Equal(5.0, StreamFlow(s, "Bypass \(blend\) stream", "B"), 2)
+        Assert.Equal(dFeed + 5, StreamFlow(s, "Raw water", "1"), 2)
+        Assert.Equal((dPerm + 5) / (dFeed + 5), CurrentCase().RO_System.Recovery, 6)
+        Assert.Equal((dPerm + 5) / (dFeed + 5) * 100, CDbl(Regex.Match(s, "System recovery</th><td class=""n"">([\d.]+)").Groups(1).Value), 1)
+        ' a new flow replaces the blend, text that is not a number stores nothing, unchecking takes it out
+        ClickTab(3)
+        f.txtBlendPermFlow.Text = "3"
+        CallForm("txtBlendPermFlow_Leave", f.txtBlendPermFlow, EventArgs.Empty)
+        Assert.Equal(dFeed + 3, CurrentCase().RO_System.feed_stream.Flow.Value, 3)
+        f.txtBlendPermFlow.Text = "abc"
+        CallForm("txtBlendPermFlow_Leave", f.txtBlendPermFlow, EventArgs.Empty)
+        Assert.Equal(dPerm + 3, CurrentCase().RO_System.permeate_stream.Flow.Value, 3)
+        f.chkBlendPerm.Checked = False
+        CallForm("chkBlendPerm_Click", f.chkBlendPerm, EventArgs.Empty)
+        Assert.False(CurrentCase().RO_System.bBlendPermeate)
+        Assert.Equal(dFeed, CurrentCase().RO_System.feed_stream.Flow.Value, 3)
+        Assert.Equal(dPerm / dFeed, CurrentCase().RO_System.Recovery, 3)
+    End Sub
+
 End Class
+

@@ -129,6 +129,79 @@ Public Class PassFlowTests
     End Sub
 
     <Fact>
+    Public Sub FlowCalculatorBlendOnTwoPassesKeepsTheCalculatorsFlows()
+        ' 50 gpm, 60 % and 80 % locked, 4 gpm of pass 1 permeate blended: pass 2 takes 26 and gives 20.8
+        Dim aFill As Func(Of Boolean, Action(Of Form)) =
+            Function(bBlend) Sub(o)
+                                 With CType(o, frmCokerCalc)
+                                     .chkLockP1F.Checked = True : .chkLockP1R.Checked = True : .chkLockP2R.Checked = True
+                                     .txtP1Feed.Text = "50" : .txtP1Rec.Text = "60" : .txtP2Rec.Text = "80"
+                                     .chkBlend.CheckState = If(bBlend, CheckState.Checked, CheckState.Unchecked)
+                                     .btnUpdate.PerformClick()
+                                     If bBlend Then
+                                         .txtBlend.Text = "4"
+                                         GetType(frmCokerCalc).GetMethod("CheckBlendFlow", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, Nothing)
+                                     End If
+                                     .btnClose.PerformClick()
+                                 End With
+                             End Sub
+        ' and so on a second OK
+        For i As Integer = 1 To 2
+            Answer("Two-Pass Flow Calculator", aFill(True))
+            CallForm("InvokeCokerCalc")
+            With CurrentCase().RO_System
+                Assert.Equal(50.0, .feed_stream.Flow.Value, 6)
+                Assert.Equal(30.0, .Passes(1).permeate_stream.Flow.Value, 6)
+                Assert.Equal(26.0, .Passes(2).feed_stream.Flow.Value, 6)
+                Assert.Equal(20.8, .Passes(2).permeate_stream.Flow.Value, 6)
+                Assert.Equal(24.8 / 50, .Recovery, 6)
+            End With
+        Next
+        ' unchecked in the calculator, the blend goes back to pass 2
+        Answer("Two-Pass Flow Calculator", aFill(False))
+        CallForm("InvokeCokerCalc")
+        With CurrentCase().RO_System
+            Assert.Equal(50.0, .feed_stream.Flow.Value, 6)
+            Assert.Equal(30.0, .Passes(1).permeate_stream.Flow.Value, 6)
+            Assert.Equal(30.0, .Passes(2).feed_stream.Flow.Value, 6)
+            Assert.Equal(0.48, .Recovery, 6)
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub SplitRunAfterTheSplitFlowChangedSetsTheRecoveryAndPass2PermeateItRan()
+        ' the split design of 30 gpm, 50 % and 80 % with 30 % (4.5 gpm) split off
+        With CurrentCase().RO_System.Passes(1)
+            .PermeateSplitPercent = 0.3
+            .PermeateSplitFlow.Value = 4.5
+            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
+        End With
+        CurrentCase().RO_System.Passes(2).Recovery = 0.8
+        cState.bPermeateSplit = True
+        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+        ' a Scaling recovery of 60 % keeps the split at 4.5; the flow calculator cancelled stores 30 % of 18
+        ClickTab(2)
+        f.txtScalingRecovery.Text = "60"
+        CallForm("UpdateScalingRecovery")
+        Answer("Two-Pass Flow Calculator", Sub(o) CType(o, frmCokerCalc).btnCancel.PerformClick())
+        CallForm("InvokeCokerCalc")
+        Assert.Equal(5.4, CurrentCase().RO_System.Passes(1).PermeateSplitFlow.Value, 6)
+
+        ClickTab(4)
+        cState.bPermeateSplit = False
+
+        ' 18 - 5.4 = 12.6 to pass 2, 10.08 from it, 15.48 in all
+        Dim dPerm As Double = StreamFlow("Permeate", "7A") + StreamFlow("Permeate split \(front\)", "S")
+        Assert.Equal(15.48, dPerm, 1)
+        With CurrentCase().RO_System
+            Assert.Equal(12.6, .Passes(2).feed_stream.Flow.Value, 2)
+            Assert.Equal(0.8 * .Passes(2).feed_stream.Flow.Value, .Passes(2).permeate_stream.Flow.Value, 6)
+            Assert.Equal(dPerm, .permeate_stream.Flow.Value, 2)
+            Assert.Equal(.permeate_stream.Flow.Value / 30, .Recovery, 6)
+        End With
+    End Sub
+
+    <Fact>
     Public Sub ScalingRecoveryOnTwoPassesSetsTheSystemRecoveryFromPass2()
         ClickTab(2)
         f.txtScalingRecovery.Text = "60"
@@ -179,3 +252,4 @@ Public Class PassFlowTests
     End Sub
 
 End Class
+

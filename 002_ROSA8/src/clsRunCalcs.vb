@@ -248,8 +248,9 @@ Public Class clsRunCalcs
                     oProject(iCase).RO_System.Passes(1).permeate_stream.Flow.Value = dblPermFlow1
                 Next
 
-                ' System permeate is pass 2 permeate plus the split flow taken from pass 1.
+                ' System permeate is pass 2 permeate plus the split flow taken from pass 1, and the recovery is that over the system feed.
                 oProject(iCase).RO_System.permeate_stream.Flow.Value = oProject(iCase).RO_System.Passes(2).permeate_stream.Flow.Value + oProject(iCase).RO_System.Passes(1).PermeateSplitFlow.Value
+                oProject(iCase).RO_System.Recovery = oProject(iCase).RO_System.permeate_stream.Flow.Value / oProject(iCase).RO_System.feed_stream.Flow.Value
                 oProject(iCase).RO_System.Passes(1).Stages(1).permeate_stream.Flow.Value = oProject(iCase).RO_System.Passes(1).PermeateSplitFlow.Value
             End If
         End If

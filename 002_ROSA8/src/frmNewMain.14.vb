@@ -258,8 +258,9 @@ ErrorHandler:
         oProject(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value = dRearFeed * dRecovery
         oProject(cState.nCurrentCase).RO_System.Passes(2).Concentrate_Stream.Flow.Value = dRearFeed - oProject(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value
         oProject(cState.nCurrentCase).RO_System.Passes(2).feed_stream.Flow.Value = dRearFeed
-        ' The copy put back after the split run keeps this feed, not the whole pass 1 permeate of the first run.
+        ' The copy put back after the split run keeps this feed and its permeate, not those of the first run.
         PassClone(2).feed_stream.Flow.Value = dRearFeed
+        PassClone(2).permeate_stream.Flow.Value = oProject(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value
         ' Must follow the flow updates above, since the set point is worked out from them.
         oProject(cState.nCurrentCase).RO_System.Passes(2).CalcPumpSetPoint()
         If bMoreStages Then

@@ -550,6 +550,9 @@ ErrHandler:
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Recovery = CokerCalcForm.dP1Rec
             ' Flux is zeroed, because flow and recovery are the values set here.
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Ave_Flux.Value = 0.0#
+            ' The blend is set before the pass flows change, so ChangePassFlow keeps the calculator's figures.
+            oProject(cState.nCurrentCase).RO_System.bBlendPermeate = CokerCalcForm.dBlendFlow > 0
+            oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = CokerCalcForm.dBlendFlow
             dFeedFlow = CokerCalcForm.dP1Feed
             ChangePassFlow(iPassNumber, dFeedFlow, m_PassOpt.feed, "InvokeCokerCalc")
 
@@ -572,7 +575,7 @@ ErrHandler:
                 oProject(cState.nCurrentCase).RO_System.bBlendPermeate = True
                 ' ChangeBlendFlow runs only when the pass 1 feed still equals the system feed.
                 If oProject(cState.nCurrentCase).RO_System.Passes.Item(1).feed_stream.Flow.Value = oProject(cState.nCurrentCase).RO_System.feed_stream.Flow.Value Then
-                    ChangeBlendFlow(m_Blend.Enable, CokerCalcForm.dBlendFlow)
+                    ChangeBlendFlow(m_Blend.Change, CokerCalcForm.dBlendFlow)
                 End If
                 chkBlendPerm.Checked = True
                 txtBlendPermFlow.Text = CokerCalcForm.dBlendFlow.ToString("0.00")
@@ -587,7 +590,6 @@ ErrHandler:
             oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Unit = oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Unit
             oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Unit_Index = oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Unit_Index
 
-            oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = CokerCalcForm.dBlendFlow
             oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Value = CokerCalcForm.dFinalPerm
 
             Call UpdateSystemValues()

@@ -448,6 +448,42 @@ Err_Renamed:
 		UpdateRecirc1()
 	End Sub
 	
+	Private Sub chkBlendPerm_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkBlendPerm.Click
+		' Checking only enables entry; the blend is stored when txtBlendPermFlow loses focus.
+		' Unchecking takes a blend that is on out of the feed and permeate.
+		If chkBlendPerm.Checked Then
+			txtBlendPermFlow.Enabled = True
+			txtBlendPermFlow.Focus()
+		ElseIf oProject.Item(cState.nCurrentCase).RO_System.bBlendPermeate Then
+			ResetUI()
+			cState.bDraw = True
+			DrawConfiguration("frmMain:chkBlendPerm_Click")
+		End If
+	End Sub
+	
+	Private Sub txtBlendPermFlow_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtBlendPermFlow.KeyPress
+		If Asc(eventArgs.KeyChar) = 13 Then
+			System.Windows.Forms.SendKeys.Send("{TAB}")
+		End If
+	End Sub
+	
+	Private Sub txtBlendPermFlow_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtBlendPermFlow.Leave
+		' A flow typed with the box checked turns the blend on, or changes the blend that is on.
+		' Text that is not a number stores nothing.
+		If chkBlendPerm.Checked And IsNumeric(txtBlendPermFlow.Text) Then
+			If oProject.Item(cState.nCurrentCase).RO_System.bBlendPermeate Then
+				ChangeBlendFlow(m_Blend.Change, CDbl(txtBlendPermFlow.Text))
+			Else
+				oProject.Item(cState.nCurrentCase).RO_System.bBlendPermeate = True
+				' The flow is typed in the unit of the system flows, which a run converts it from.
+				oProject.Item(cState.nCurrentCase).RO_System.BlendPermeateFlow.Unit_Index = oProject.Item(cState.nCurrentCase).RO_System.permeate_stream.Flow.Unit_Index
+				ChangeBlendFlow(m_Blend.Enable, CDbl(txtBlendPermFlow.Text))
+			End If
+			cState.bDraw = True
+			DrawConfiguration("frmMain:txtBlendPermFlow_Leave")
+		End If
+	End Sub
+	
 	Private Sub txtPass2ConcFlow_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtPass2ConcFlow.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 		
