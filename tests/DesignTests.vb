@@ -105,6 +105,11 @@ Public Class DesignTests
         f.txtBlendPermFlow.Text = "abc"
         CallForm("txtBlendPermFlow_Leave", f.txtBlendPermFlow, EventArgs.Empty)
         Assert.Equal(dPerm + 3, CurrentCase().RO_System.permeate_stream.Flow.Value, 3)
+        ' and so it reads after a save and reopening
+        Dim sFile As String = Path.Combine(sOutDir, "blend.rosa")
+        Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
+        CallForm("OpenByIcon", "ROSA8.exe """ & sFile & """")
+        Assert.Equal(dFeed + 3, CurrentCase().RO_System.feed_stream.Flow.Value, 3)
         f.chkBlendPerm.Checked = False
         CallForm("chkBlendPerm_Click", f.chkBlendPerm, EventArgs.Empty)
         Assert.False(CurrentCase().RO_System.bBlendPermeate)

@@ -336,7 +336,8 @@ L0:
                 objProject.Item(CStr(lngCaseNumber)).WaterFed.ID = objProject.Item(CStr(lngCaseNumber)).RO_System.Passes.Item(1).feed_stream.ID
 
 
-                objProject.Item(CStr(lngCaseNumber)).RO_System.feed_stream.Flow.Value = objProject.Item(CStr(lngCaseNumber)).RO_System.Passes.Item(1).feed_stream.Flow.Value
+                ' The system feed is pass 1's feed, plus the blend flow for a single pass, as ChangePassFlow sets it.
+                objProject.Item(CStr(lngCaseNumber)).RO_System.feed_stream.Flow.Value = objProject.Item(CStr(lngCaseNumber)).RO_System.Passes.Item(1).feed_stream.Flow.Value + IIf(n = 1, objProject.Item(CStr(lngCaseNumber)).RO_System.BlendPermeateFlow.Value, 0)
 
                 ' System permeate is the last pass's permeate plus the blend flow. For example, 90
                 ' + 10 = 100.
