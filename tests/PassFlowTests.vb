@@ -37,6 +37,18 @@ Public Class PassFlowTests
         Throw New ArgumentException(sLabel)
     End Function
 
+    ''' <summary>What the flow calculator leaves on OK for 30 gpm, 50 % and 80 % with 30 % (4.5 gpm) split off.</summary>
+    Private Sub SplitDesign()
+        With CurrentCase().RO_System.Passes(1)
+            .PermeateSplitPercent = 0.3
+            .PermeateSplitFlow.Value = 4.5
+            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
+        End With
+        CurrentCase().RO_System.Passes(2).Recovery = 0.8
+        cState.bPermeateSplit = True
+        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+    End Sub
+
     <Fact>
     Public Sub MaxPassRecycleRunBalancesThePassFeedAndDrawsTheDiagram()
         f.chkRecirc2.Checked = True
@@ -58,15 +70,7 @@ Public Class PassFlowTests
 
     <Fact>
     Public Sub PermeateSplitRunGivesTheFlowCalculatorsFlows()
-        ' what the flow calculator leaves on OK for 30 gpm, 50 % and 80 % with 30 % split off
-        With CurrentCase().RO_System.Passes(1)
-            .PermeateSplitPercent = 0.3
-            .PermeateSplitFlow.Value = 4.5
-            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
-        End With
-        CurrentCase().RO_System.Passes(2).Recovery = 0.8
-        cState.bPermeateSplit = True
-        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+        SplitDesign()
         Assert.Equal(10.5, CurrentCase().RO_System.Passes(2).feed_stream.Flow.Value, 9)
         CallForm("ChangePassFlow", 2, 10.5, frmNewMain.m_PassOpt.feed, "PassFlowTests")
         Assert.Equal(15.0, CurrentCase().RO_System.Passes(1).permeate_stream.Flow.Value, 9)
@@ -170,15 +174,7 @@ Public Class PassFlowTests
 
     <Fact>
     Public Sub SplitRunAfterTheSplitFlowChangedSetsTheRecoveryAndPass2PermeateItRan()
-        ' the split design of 30 gpm, 50 % and 80 % with 30 % (4.5 gpm) split off
-        With CurrentCase().RO_System.Passes(1)
-            .PermeateSplitPercent = 0.3
-            .PermeateSplitFlow.Value = 4.5
-            .PermeateSplitFlow.Unit_Index = CurrentCase().WaterFed.Flow.Unit_Index
-        End With
-        CurrentCase().RO_System.Passes(2).Recovery = 0.8
-        cState.bPermeateSplit = True
-        CallForm("ChangePassFlow", 1, 30.0, frmNewMain.m_PassOpt.feed, "PassFlowTests")
+        SplitDesign()
         ' a Scaling recovery of 60 % keeps the split at 4.5; the flow calculator cancelled stores 30 % of 18
         ClickTab(2)
         f.txtScalingRecovery.Text = "60"

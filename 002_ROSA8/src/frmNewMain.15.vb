@@ -550,6 +550,8 @@ ErrHandler:
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Recovery = CokerCalcForm.dP1Rec
             ' Flux is zeroed, because flow and recovery are the values set here.
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Ave_Flux.Value = 0.0#
+            'Bug #31: Reset p1f:bf ratio for 2 pass blend perm case
+            '         must be done before changeblendflow called
             ' The blend is set before the pass flows change, so ChangePassFlow keeps the calculator's figures.
             oProject(cState.nCurrentCase).RO_System.bBlendPermeate = CokerCalcForm.dBlendFlow > 0
             oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = CokerCalcForm.dBlendFlow
@@ -570,9 +572,6 @@ ErrHandler:
             End If
 
             If CokerCalcForm.dBlendFlow > 0 Then
-                'Bug #31: Reset p1f:bf ratio for 2 pass blend perm case
-                '         must be done before changeblendflow called
-                oProject(cState.nCurrentCase).RO_System.bBlendPermeate = True
                 ' ChangeBlendFlow runs only when the pass 1 feed still equals the system feed.
                 If oProject(cState.nCurrentCase).RO_System.Passes.Item(1).feed_stream.Flow.Value = oProject(cState.nCurrentCase).RO_System.feed_stream.Flow.Value Then
                     ChangeBlendFlow(m_Blend.Change, CokerCalcForm.dBlendFlow)
@@ -580,7 +579,6 @@ ErrHandler:
                 chkBlendPerm.Checked = True
                 txtBlendPermFlow.Text = CokerCalcForm.dBlendFlow.ToString("0.00")
             Else
-                oProject(cState.nCurrentCase).RO_System.bBlendPermeate = False
                 ChangeBlendFlow(m_Blend.Disable, 0.0#)
                 chkBlendPerm.Checked = False
                 txtBlendPermFlow.Text = sNone
