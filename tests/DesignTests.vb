@@ -117,5 +117,28 @@ Public Class DesignTests
         Assert.Equal(dPerm / dFeed, CurrentCase().RO_System.Recovery, 3)
     End Sub
 
+    <Fact>
+    Public Sub PassCountChangedWithABlendOnTakesTheBlendOut()
+        EnterFeed()
+        ClickTab(3)
+        Dim dFeed As Double = CurrentCase().RO_System.feed_stream.Flow.Value
+        For Each rbPasses As RadioButton In {f.rb2Pass, f.rb1Pass}
+            f.chkBlendPerm.Checked = True
+            CallForm("chkBlendPerm_Click", f.chkBlendPerm, EventArgs.Empty)
+            f.txtBlendPermFlow.Text = "2"
+            CallForm("txtBlendPermFlow_Leave", f.txtBlendPermFlow, EventArgs.Empty)
+            rbPasses.PerformClick()
+            Assert.False(CurrentCase().RO_System.bBlendPermeate)
+            Assert.Equal("", f.txtBlendPermFlow.Text.Trim())
+            Assert.Equal(dFeed, CurrentCase().RO_System.Passes(1).feed_stream.Flow.Value, 3)
+        Next
+        Assert.Equal(dFeed, CurrentCase().RO_System.feed_stream.Flow.Value, 3)
+        ClickTab(4)
+        Assert.Equal("Run complete: 0 error(s).", f.ToolStripStatusLabel3.Text)
+        Dim s As String = File.ReadAllText(Path.Combine(sOutDir, "MyProject01Overview.html"))
+        Assert.DoesNotContain("Bypass", s)
+        Assert.Equal(dFeed, StreamFlow(s, "Raw water", "1"), 2)
+    End Sub
+
 End Class
 

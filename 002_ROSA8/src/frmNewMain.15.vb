@@ -157,7 +157,7 @@ ErrHandler:
         If intNum > 0 And intNum < intPassCount Then
             'If we cut out pass 2 in a blend perm case, need to uncheck blend perm box
             If oProject(cState.nCurrentCase).RO_System.bBlendPermeate = True Then
-                chkBlendPerm.Checked = False
+                ResetUI()
                 oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = 0.0#
             End If
 
@@ -186,7 +186,7 @@ ErrHandler:
             If sModel = "" Then sModel = oProject(cState.nCurrentCase).RO_System.Passes.Item(intPassCount).Stages.Item(1).PressureVessels.Item(1).Elements.Item(1).ProdName
 
             If oProject(cState.nCurrentCase).RO_System.bBlendPermeate = True Then
-                chkBlendPerm.Checked = False
+                ResetUI()
                 oProject(cState.nCurrentCase).RO_System.BlendPermeateFlow.Value = 0.0#
             End If
 
