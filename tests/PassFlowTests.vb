@@ -149,27 +149,19 @@ Public Class PassFlowTests
                                      .btnClose.PerformClick()
                                  End With
                              End Sub
-        ' and so on a second OK
-        For i As Integer = 1 To 2
-            Answer("Two-Pass Flow Calculator", aFill(True))
+        ' and so on a second OK; unchecked in the calculator, the blend goes back to pass 2
+        For Each bBlend As Boolean In {True, True, False}
+            Answer("Two-Pass Flow Calculator", aFill(bBlend))
             CallForm("InvokeCokerCalc")
+            Dim dBlend As Double = If(bBlend, 4.0, 0.0)
             With CurrentCase().RO_System
                 Assert.Equal(50.0, .feed_stream.Flow.Value, 6)
                 Assert.Equal(30.0, .Passes(1).permeate_stream.Flow.Value, 6)
-                Assert.Equal(26.0, .Passes(2).feed_stream.Flow.Value, 6)
-                Assert.Equal(20.8, .Passes(2).permeate_stream.Flow.Value, 6)
-                Assert.Equal(24.8 / 50, .Recovery, 6)
+                Assert.Equal(30.0 - dBlend, .Passes(2).feed_stream.Flow.Value, 6)
+                Assert.Equal((30.0 - dBlend) * 0.8, .Passes(2).permeate_stream.Flow.Value, 6)
+                Assert.Equal(((30.0 - dBlend) * 0.8 + dBlend) / 50, .Recovery, 6)
             End With
         Next
-        ' unchecked in the calculator, the blend goes back to pass 2
-        Answer("Two-Pass Flow Calculator", aFill(False))
-        CallForm("InvokeCokerCalc")
-        With CurrentCase().RO_System
-            Assert.Equal(50.0, .feed_stream.Flow.Value, 6)
-            Assert.Equal(30.0, .Passes(1).permeate_stream.Flow.Value, 6)
-            Assert.Equal(30.0, .Passes(2).feed_stream.Flow.Value, 6)
-            Assert.Equal(0.48, .Recovery, 6)
-        End With
     End Sub
 
     <Fact>
