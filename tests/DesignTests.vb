@@ -140,5 +140,16 @@ Public Class DesignTests
         Assert.Equal(dFeed, StreamFlow(s, "Raw water", "1"), 2)
     End Sub
 
+    <Fact>
+    Public Sub BlendRowIsGreyedOnlyOnThePass1ViewOfTwoPasses()
+        EnterFeed()
+        ClickTab(3)
+        For Each rbView As RadioButton In {f.rb2Pass, f.rbCurrentPass1, f.rbCurrentPass2, f.rb1Pass}
+            rbView.PerformClick()
+            Assert.Equal(rbView IsNot f.rbCurrentPass1, f.chkBlendPerm.Enabled)
+            Assert.Equal(rbView IsNot f.rbCurrentPass1, f.txtBlendPermFlow.Enabled)
+        Next
+    End Sub
+
 End Class
 

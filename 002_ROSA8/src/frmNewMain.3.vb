@@ -538,6 +538,9 @@ bad:
     Private Sub FinalRecircControlsState()
         'Final State of recirc controls
         On Error GoTo bad
+        ' The blend row is open on one pass and on pass 2; the pass 1 view of two passes greys it.
+        chkBlendPerm.Enabled = True
+        txtBlendPermFlow.Enabled = True
         ' In a single pass, chkRecirc2 is always off and chkRecirc1 is enabled only on stage 1.
         If cState.nPasses = 1 Then
             chkRecirc2.Enabled = False
@@ -554,6 +557,7 @@ bad:
             Case 1
                 'Note: chkRecirc2 not available in pass 2
                 chkBlendPerm.Enabled = False
+                txtBlendPermFlow.Enabled = False
                 chkRecirc2.Enabled = True
                 If cState.nCurrentStage > 1 Then
                     chkRecirc1.Enabled = False
