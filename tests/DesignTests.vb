@@ -149,6 +149,11 @@ Public Class DesignTests
             Assert.Equal(rbView IsNot f.rbCurrentPass1, f.chkBlendPerm.Enabled)
             Assert.Equal(rbView IsNot f.rbCurrentPass1, f.txtBlendPermFlow.Enabled)
         Next
+        ' with a permeate split, an unticked box on the pass 2 view stays greyed
+        f.rb2Pass.PerformClick()
+        cState.bPermeateSplit = True
+        f.rbCurrentPass2.PerformClick()
+        Assert.False(f.chkBlendPerm.Enabled)
     End Sub
 
 End Class
