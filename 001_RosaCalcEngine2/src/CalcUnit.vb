@@ -63,8 +63,10 @@ Default Public Property BeginLoop(ByVal idx As Short) As Short
             End If
         Next i
         ' BeginCount never goes above 10.
-        If mvarBeginLoopCount < 10 Then mvarBeginLoopCount = mvarBeginLoopCount + 1
-        mvarBeginLoopCol(mvarBeginLoopCount) = Value
+        If mvarBeginLoopCount < 10 Then
+            mvarBeginLoopCount = mvarBeginLoopCount + 1
+            mvarBeginLoopCol(mvarBeginLoopCount) = Value
+        End If
     End Set
 End Property
 Public ReadOnly Property BeginCount() As Short
