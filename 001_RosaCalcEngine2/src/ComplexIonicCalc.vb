@@ -226,6 +226,8 @@ ErrHandler:
         Dim MatrixSize As Integer
         Dim SumChange As Double
         Dim iCountMatrix As Long
+        Dim StepScale As Double
+        Dim iBest As Integer
 
 
         On Error GoTo ErrHandler
@@ -268,8 +270,9 @@ ErrHandler:
                     ' Scales the whole step so this ion lands exactly on NominalZeroConcentration.
                     ' Only ions up to iC are recomputed here; later ions use the scaled step in
                     ' their own pass.
+                    StepScale = (NominalZeroConcentration - Cp0(iC)) / (DeltaCp(iC) / Pow(2, iTest))
                     For jC = 0 To (NumIonsNotZero - 1)
-                        DeltaCp(jC) = DeltaCp(jC) * (NominalZeroConcentration - Cp0(iC)) / (DeltaCp(iC) / Pow(2, iTest))
+                        DeltaCp(jC) = DeltaCp(jC) * StepScale
                     Next
                     For jC = 0 To iC
                         Cp(jC) = Cp0(jC) + DeltaCp(jC) / Pow(2, iTest)
@@ -280,8 +283,9 @@ ErrHandler:
                 If Cp(iC) > Cp0(iC) * 3 Then
                     ' Shrinks the whole step when this ion would exceed three times its starting
                     ' value. Ions are recomputed the same way as above.
+                    StepScale = 3 * Cp0(iC) / DeltaCp(iC) / Pow(2, iTest)
                     For jC = 0 To (NumIonsNotZero - 1)
-                        DeltaCp(jC) = DeltaCp(jC) * (3 * Cp0(iC) / DeltaCp(iC) / Pow(2, iTest))
+                        DeltaCp(jC) = DeltaCp(jC) * StepScale
                     Next
                     For jC = 0 To iC
                         Cp(jC) = Cp0(jC) + DeltaCp(jC) / Pow(2, iTest)
@@ -348,6 +352,13 @@ ErrHandler:
             Next
 
             Call Amoeba(CpMatrix, ConvMatrix, CShort(NumIonsNotZero), RequiredConvergence)
+            iBest = MatrixSize
+            For iC = 0 To (NumIonsNotZero - 1)
+                If ConvMatrix(iC) < ConvMatrix(iBest) Then iBest = iC
+            Next
+            For iC = 0 To (NumIonsNotZero - 1)
+                Cp(iC) = CpMatrix(iBest, iC)
+            Next
         End If
 
 ExitHere:
@@ -587,7 +598,7 @@ ErrHandler:
             ' A negative bulk value falls back to half of CfEnter, and Cp is recomputed from it.
             If Cf(iC) < 0 Then
                 Cf(iC) = CfEnter(iC) / 2
-                Cp(iC) = CfEnter(iC) / 2 * (flow - Flux * Area / 2) / (Flux * Area / 2)
+                Cp(iC) = CfEnter(iC) / 2 * (flow + Flux * Area / 2) / (Flux * Area / 2)
             End If
             TimeValue = Cp(iC) / Cf(iC) + PolarTempExp3(iC) * (Cf(iC) - Cp(iC)) / Cf(iC)
             ' The polarization factor is floored at 1, so the surface concentration Cm never
