@@ -568,7 +568,8 @@ Public Class Element
             If IntTempMidFeedFlow = MidMembMidFlow Then
                 ' If the new estimate equals the current flux exactly, the search is treated as
                 ' finished at that flux, and the step below takes the midpoint.
-                IntTempFeedCond = IntTempMidFeedCond = MidMembMidFlow
+                IntTempFeedCond = MidMembMidFlow
+                IntTempMidFeedCond = MidMembMidFlow
             ElseIf IntTempMidFeedFlow < MidMembMidFlow Then
                 'Lower the high bound
                 IntTempFeedCond = MidMembMidFlow
@@ -599,7 +600,7 @@ Public Class Element
                 ' j counts how often the bounds have collapsed while the multi-ion branch is
                 ' active. This selects the Case above.
                 j = j + 1
-                If j < 2 Then
+                If j <= 2 Then
                     IntTempFeedCond = IntTempFeedCond * 2
                     If IntTempFeedCond > IntTempPermeateFlow Then IntTempFeedCond = IntTempPermeateFlow
                     IntTempMidFeedCond = IntTempMidFeedCond / 2
