@@ -513,9 +513,11 @@ Err_Renamed:
                 End If
 
                 'this section accounts for chloride transferred with potassium by BP1
-                x = BN_manual * b(n) / Molar_salts * BP1 / (BP1 + Flux)
-                Transfer_rate(p) = Transfer_rate(p) + x
-                BP = BP - x
+                If b(n) > 0 Then
+                    x = BN_manual * b(n) / Molar_salts * BP1 / (BP1 + Flux)
+                    Transfer_rate(p) = Transfer_rate(p) + x
+                    BP = BP - x
+                End If
 
             End If
             '-----------------------------------------------------------------
