@@ -71,11 +71,10 @@ Public Class Pressure_Vessel
         Dim CurET As ElementType
 
         If sCurrentStage = "P1 S1" Then
-            ' Originals are saved only on the "P1 S1" pass and are read from element 1. The "P1
-            ' S2" branch saves nothing, so ResetConstructionData then writes back whatever the
-            ' last "P1 S1" pass saved.
-            dOriginalPathLength = mvarElement.Item(1).ElementType.Path_Length
-            dOriginalEffSurfaceArea = mvarElement.Item(1).ElementType.Effective_Surface_Area
+            ' Originals are saved on each pass from the element that pass modifies, so
+            ' ResetConstructionData writes back that element's own values.
+            dOriginalPathLength = mvarElement.Item(nElementWhichSplitOccurs).ElementType.Path_Length
+            dOriginalEffSurfaceArea = mvarElement.Item(nElementWhichSplitOccurs).ElementType.Effective_Surface_Area
 
             'change the Effective Surface Area of the 1st Element
             '   ESA1e = ESA1e*Pe
@@ -89,6 +88,9 @@ Public Class Pressure_Vessel
             bModifyP1S1 = True
         End If
         If sCurrentStage = "P1 S2" Then
+            dOriginalPathLength = mvarElement.Item(1).ElementType.Path_Length
+            dOriginalEffSurfaceArea = mvarElement.Item(1).ElementType.Effective_Surface_Area
+
             'change the Effective Surface Area of the 1st Element
             '   ESA1e = ESA1e*(1-Pe)
             CurET = mvarElement.Item(1).ElementType
