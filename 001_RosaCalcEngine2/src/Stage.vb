@@ -209,9 +209,10 @@ Public Class Stage
         perform_calculations = 0
         calcs_performed = True
         Exit Function
-' After an error the function returns 0, the same as success, and calcs_performed is not set.
+' After an error the function returns -1, and calcs_performed is not set.
 ErrHandler:
         EH.colMsg.Add("*Exception in Stage:perform_calculations: " & Err.Description)
+        perform_calculations = -1
         Exit Function
     End Function
 End Class
