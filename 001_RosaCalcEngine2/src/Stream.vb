@@ -298,7 +298,7 @@ ErrHand:
         With mvarSolutes
             If .Count = 0 Then
                 For i = 1 To feed1_stream.Solute.Count
-                    .Add(feed1_stream.ID, comp, 0)
+                    .Add(feed1_stream.Solute(i).ID, feed1_stream.Solute(i).Component, 0)
                 Next
             End If
             ' Solutes are mixed by position, so both feeds and this stream must list solutes in
@@ -475,7 +475,7 @@ ErrHand:
                 B2 = -C1 * (1 + OH_guess / Kw_old2 + OH_guess * OH_guess / Kw_old2 / Kw4) ^ -2 * (1 / Kw_old2 + 2 * OH_guess / Kw_old2 / Kw4)
                 C2 = C1 * (Kw_old2 * Kw4 / OH_guess / OH_guess + Kw4 / OH_guess + 1) ^ -2 * (Kw_old2 * Kw4 * (2 * OH_guess ^ -3) + Kw4 * OH_guess ^ -2)
 
-                ne_iter = OHtotal - Kw_old * B1 / (OH_guess + Kw_old) - ProtonGuess_new + ProtonGuess_old - Kw4_guess - OH_guess * NH4 / (OH_guess + Kw_old3)
+                ne_iter = OHtotal + Kw_old * B1 / (OH_guess + Kw_old) - ProtonGuess_new + ProtonGuess_old - Kw4_guess - OH_guess * NH4 / (OH_guess + Kw_old3)
                 dH_new = -B1 * Kw_old / (OH_guess + Kw_old) ^ 2 - C2 + B2 - 1 - 10 ^ -14 / OH_guess / OH_guess - NH4 * Kw_old3 / (OH_guess + Kw_old3) ^ 2
                 OH_next = OH_guess - ne_iter / dH_new
 
