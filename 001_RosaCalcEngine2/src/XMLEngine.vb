@@ -152,12 +152,12 @@ Public Class XMLEngine
 
         Return EH.colMsg
 
-' Err is trapped until Exit Function. The function result is never assigned on this path, so the
-' caller gets Nothing instead of the message collection. The message added here can only be read
-' through EH.colMsg.
+' Err is trapped until the function returns. The log file is closed if it was written, and the
+' caller gets the message collection, including the message added here.
 ErrorHandler:
+        If bReadOnly = False Then FileClose(LogFile)
         EH.colMsg.Add("*Exception in XMLEngine:RunSystem: " & Err.Description)
-        Exit Function
+        Return EH.colMsg
 
     End Function
 
