@@ -14,7 +14,7 @@ Public Function Add(ByRef ID As String, ByRef ThisComponent As Component, ByRef 
     ' set the properties passed into the method
     objNewMember.ID = ID
 
-    objNewMember.Concentration = 0.0
+    objNewMember.Concentration = Concentration
     ' The solute holds a reference to the passed Component, so several solutes may share one and
     ' see its later changes.
     objNewMember.Component = ThisComponent
