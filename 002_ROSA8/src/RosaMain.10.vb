@@ -484,7 +484,7 @@ modError:
                             o.Convergences.Item(i - 2).CalOutput("modRosaMain:proAssignPermConvInPass")
                             'Reset destinaitons for the stages feeding the convergences
 
-                            o.Stages.Item(CStr(i)).Feed_source_Idx = o.Stages.Item(CStr(i - 2)).ID
+                            o.Stages.Item(CStr(i)).Feed_source_Idx = o.Stages.Item(CStr(i - 1)).ID
                             o.Stages.Item(CStr(i)).Permeate_Destination_Idx = o.Convergences.Item(i - 2).ID
                             o.Stages.Item(CStr(i)).permeate_destination_type = 301
                         End If
@@ -524,9 +524,9 @@ modError:
                         o.Stages.Item(CStr(i)).permeate_destination_type = 300
 
                         If NumStage > 1 Then
-                            'Just assign stage 1 permeate to attach to sys perm
-                            o.Stages.Item(CStr(i)).Permeate_Destination_Idx = o.Stages.Item(CStr(i)).ID
-                            o.Stages.Item(CStr(i)).permeate_destination_type = 201
+                            'Stage permeate attaches to Feed1 of this convergence
+                            o.Stages.Item(CStr(i)).Permeate_Destination_Idx = c.ID
+                            o.Stages.Item(CStr(i)).permeate_destination_type = 300
                         End If
 
 
