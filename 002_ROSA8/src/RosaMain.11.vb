@@ -108,7 +108,6 @@ Partial Module RosaMain
             If i > 1 Then
                 'Convergence recieves concentrate from Converged concentrate
                 Conv.Feed1_source_Idx = o.RO_System.Convergences(i - 1).ID
-                Conv.Feed1_Stream.Flow.Value = o.RO_System.Convergences(i - 1).Out_Stream.Flow.Value
                 Conv.Feed1_source_type = 302 'OBJ_Conv_Mixed
 
                 'Convergence sends concentrate gray value to the next pass
@@ -118,6 +117,7 @@ Partial Module RosaMain
                 o.RO_System.Convergences(i - 1).Feed2_Stream.Flow.Value = o.RO_System.Passes(i).Concentrate_Stream.Flow.Value
                 ' Recomputes the previous convergence's output after its Feed2 flow changed.
                 o.RO_System.Convergences(i - 1).CalOutput("modRosaMain:priAssignSystemConvs")
+                Conv.Feed1_Stream.Flow.Value = o.RO_System.Convergences(i - 1).Out_Stream.Flow.Value
                 ' The previous convergence now feeds this new one instead of the system
                 ' concentrate.
                 o.RO_System.Convergences(i - 1).Out_Destination_Idx = Conv.ID
@@ -125,7 +125,7 @@ Partial Module RosaMain
 
                 'Pass sends concentrate to the converge
                 o.RO_System.Passes(i - 1).Concentrate_Target_type = 300
-                o.RO_System.Passes(i - 1).Concentrate_Target_Idx = Conv.ID
+                o.RO_System.Passes(i - 1).Concentrate_Target_Idx = o.RO_System.Convergences(i - 1).ID
 
             End If
 
@@ -336,7 +336,7 @@ L0:
         End If
 
         ' Concentrate is feed minus permeate, e.g. 100 - 75 = 25.
-        oTarget.Concentrate_Stream.Flow.Value = oSrc.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
+        oTarget.Concentrate_Stream.Flow.Value = oTarget.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
 
         If Not blnNoPassData Then
 
