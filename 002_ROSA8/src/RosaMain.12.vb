@@ -418,7 +418,7 @@ ErrHandler:
                 sTemp = strSource
             Else
                 'Delimiter found
-                sTemp = Trim(Mid(strSource, nDelimiterStart + 1))
+                sTemp = Trim(Mid(strSource, nDelimiterStart + Len(strDelimiter)))
             End If
         End If
 
