@@ -17,7 +17,7 @@ Partial Module RosaMain
         If intNum <= oS.Passes.Count And oS.Passes.Count > 1 Then
             intLast = oS.Passes.Count
             For i = intLast To intNum + 1 Step -1
-                oS.Passes.Remove(intLast)
+                oS.Passes.Remove(i)
             Next i
             intLast = oS.Passes.Count
             If intLast > 0 Then
