@@ -25,12 +25,14 @@ Partial Module RosaMain
         If Not o2 Is Nothing Then
             For intIndY = 1 To o2.Count
                 Test = False
-                For intIndX = 1 To o1.Count
-                    If Trim(UCase(o1.Item(intIndX).RName)) = Trim(UCase(o2.Item(intIndY).RName)) Then
-                        Test = True
-                        Exit For
-                    End If
-                Next
+                If Not o1 Is Nothing Then
+                    For intIndX = 1 To o1.Count
+                        If Trim(UCase(o1.Item(intIndX).RName)) = Trim(UCase(o2.Item(intIndY).RName)) Then
+                            Test = True
+                            Exit For
+                        End If
+                    Next
+                End If
                 ' Empty o2 names are skipped. Unlike the o1 entries, the inserted text is not
                 ' trimmed.
                 If Not Test And o2.Item(intIndY).RName <> vbNullString Then
@@ -51,6 +53,7 @@ PROC_ERR:
 
         strDesc = ""
         For intIndX = 0 To cbo.Items.Count - 1
+            strDesc = cbo.GetItemText(cbo.Items(intIndX))
             If intIdx > 0 And idx2 > 0 Then
                 If intIdx = idx2 Then
                     Test = True
