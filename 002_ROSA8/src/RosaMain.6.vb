@@ -18,6 +18,7 @@ Partial Module RosaMain
         Dim nStage As Short
         Dim iStage As Short
         Dim nConv As Short
+        Dim nPriorConv As Short
 
 
         ' set up internal widget connections and values
@@ -80,8 +81,11 @@ Partial Module RosaMain
                     oProjItem.RO_System.Passes(iPass).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.ID           ' if positive, points to system level permeate final tank (id = 1000)
                 End If
             ElseIf iPass > 1 And iPass < nPasses Then  ' no need to assign objects to last pass
-                oProjItem.RO_System.Passes(iPass - 1).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.Passes(iPass).ID   ' pPriorPass.Convergences points to pNextPass (convergence for product of this pass)
-                oProjItem.RO_System.Passes(iPass - 1).Convergences(nConv).Out_Destination_type = eTargetNodeId.membrane_Pass
+                nPriorConv = CType(oProjItem.RO_System.Passes(iPass - 1).Convergences.Count, Short)
+                If nPriorConv > 0 Then
+                    oProjItem.RO_System.Passes(iPass - 1).Convergences(nPriorConv).Out_Destination_Idx = oProjItem.RO_System.Passes(iPass).ID   ' pPriorPass.Convergences points to pNextPass (convergence for product of this pass)
+                    oProjItem.RO_System.Passes(iPass - 1).Convergences(nPriorConv).Out_Destination_type = eTargetNodeId.membrane_Pass
+                End If
                 ' for divergence, the source is the pPriorPass.Concentrate (waste point to point , no Recirc if first stage, and waste is vessel model if not first stage
             End If
 
@@ -126,6 +130,7 @@ Partial Module RosaMain
             priAssignPermSplitAndRecycleObjects(oProjItem)
         End If
 
+        AssignWidgetObjects2Proj = True
         Exit Function
 
 ErrorHandler:
