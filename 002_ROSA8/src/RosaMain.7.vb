@@ -276,12 +276,12 @@ Partial Module RosaMain
         '.. Read Every Feed 
         Dim oStream As cWater
 
-		' VB.NET arrays start at 0, so with gvarMaxFd = 1 only feed 0 is read. Otherwise feeds 0
-		' and 1 are read, and the message appears only when the array reaches index 2, where the
-		' loop stops.
+		' VB.NET arrays start at 0, so with gvarMaxFd = 1 only feed 0 is read. Otherwise the
+		' message appears when the array reaches index 1, where the loop stops, so only feed 0
+		' is read.
 		For i = LBound(gintMFWaType) To UBound(gintMFWaType)
 			If (gvarMaxFd = 1) And i > 0 Then Exit For
-			If i > 1 Then
+			If i > 0 Then
                 strMsg = "The file contains multiple feeds. This program only reads"
                 strMsg = strMsg & " the first feed and you need to add additional feeds after loading the data."
                 MsgBox(strMsg, MsgBoxStyle.OkOnly, "Multiple Feeds in Files Are Not Imported")
@@ -326,7 +326,7 @@ Partial Module RosaMain
                 oStream.TDS.Value = gvarFeedTDS(i)
                 TDSSum = TDSSum + gvarFeedTDS(i) * oStream.Feeding_Fraction
             End If
-            If Not IsDBNull(gvarFeedGPM(1)) Then
+            If Not IsDBNull(gvarFeedGPM(i)) Then
                 oStream.Flow.Value = gvarFeedGPM(i) * oStream.Feeding_Fraction
             End If
 
@@ -360,7 +360,7 @@ Partial Module RosaMain
             oProjItem.WaterFeeds.Add(oStream, CStr(oStream.FeedNum))
         Next i
 
-        oProjItem.SmallCommercial = SmallCommSys(CShort(gintMFWaType(1)))
+        oProjItem.SmallCommercial = SmallCommSys(CShort(gintMFWaType(0)))
         oProjItem.EnterIons = (sgnStreamConcSum > 0)
         If Not oProjItem.EnterIons Then
             If oProjItem.WaterFed.pH = 0 Then oProjItem.WaterFed.pH = oProjItem.WaterFeeds.Item(1).pH
@@ -374,7 +374,7 @@ Partial Module RosaMain
         End If
         ' TDSSum is the sum of feed TDS times Feeding_Fraction. For example, one feed of 1500 with
         ' fraction 1 gives 1500.
-        oProjItem.WaterFed.TDS.Value = TDSSum
+        If oProjItem.EnterIons Or TDSSum > 0 Then oProjItem.WaterFed.TDS.Value = TDSSum
         ' When only the per-feed ions carry concentrations, the feed mixture is recalculated. When
         ' only the single-feed ion list does, priCpWaters is called with WaterFed and the first
         ' feed. When both or neither carry concentrations, neither call runs.
