@@ -49,6 +49,7 @@ Err_Handler:
         thisMemStream.Close()
         Exit Sub
 Err_Handler:
+        If objStream IsNot Nothing Then objStream.Close()
         MessageBox.Show(Err.Description, "cZipFile:LoadCFG", MessageBoxButtons.OK, MessageBoxIcon.Error)
         EH.LogError(Err, "cZipFile:LoadCFG")
     End Sub
@@ -82,7 +83,7 @@ Err_Handler:
 
         On Error GoTo Err_Handler
 
-        objStream = File.Open(sFileName, FileMode.Open)
+        objStream = File.Open(sFileName, FileMode.Open, FileAccess.Read)
 
         thisZip.Open(objStream)
         thisZip.Item(0).Unzip(thisMemStream)
