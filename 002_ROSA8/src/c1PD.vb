@@ -43,9 +43,8 @@ Public Class c1PD
         bBlend = bB
         bRecirc = bR
 
-        ' bPhAdj is only ever set here and never cleared, so it stays True for later calls on this
-        ' instance.
-        If nScalingType = 1 Then bPhAdj = True
+        ' bPhAdj is set here from the scaling type on every call.
+        bPhAdj = (nScalingType = 1)
 
         ' P1 must run first: it sets nXpos and nYpos, which every Add routine positions from.
         P1()
@@ -58,10 +57,12 @@ Public Class c1PD
         ' replaces the previous img.gif.
         ' Bitmap.Save writes outside the managed file layer: GetFullPath gives the system's separators.
         bm.Save(Path.GetFullPath(Path.Combine(cState.sCurrentTargetOutputFolder, "img.gif")), System.Drawing.Imaging.ImageFormat.Gif)
+        g.Dispose()
 
         Exit Sub
 L0:
         RosaMain.EH.LogError(Err, "c1PD.DrawP1")
+        If g IsNot Nothing Then g.Dispose()
 
     End Sub
     Private Sub P1()
@@ -92,7 +93,7 @@ L0:
             p1label = "Pass 1"
         End If
         If b1 = "zh-CN" Then
-            Dim sName As String = System.Globalization.CultureInfo.CurrentCulture.Name
+            Dim sName As String = System.Threading.Thread.CurrentThread.CurrentUICulture.Name
             ' The UI culture is switched only around this lookup, so the resource manager returns
             ' the zh-CN string.
             System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(b1)
@@ -167,6 +168,8 @@ L0:
         sSize = g.MeasureString(s, stdF)
         g.DrawRectangle(pen, x, y, Int(sSize.Width), Int(sSize.Height))
         g.DrawString(s, stdF, br, x, y)
+        pen.Dispose()
+        br.Dispose()
     End Sub
 
     Private Sub AddP1Blend()
