@@ -80,10 +80,12 @@ Public Class c2PD
         ' Each call overwrites img.gif in the current output folder.
         ' Bitmap.Save writes outside the managed file layer: GetFullPath gives the system's separators.
         bm.Save(System.IO.Path.GetFullPath(System.IO.Path.Combine(cState.sCurrentTargetOutputFolder, "img.gif")), System.Drawing.Imaging.ImageFormat.Gif)
+        g.Dispose()
         Exit Sub
 L0:
         MessageBox.Show(Err.Description, "DrawP2", _
                         MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If g IsNot Nothing Then g.Dispose()
     End Sub
 
     Private Sub P2()
@@ -110,7 +112,7 @@ L0:
         End If
 
         If lang = "zh-CN" Then
-            Dim strCurrentCulture As String = System.Globalization.CultureInfo.CurrentCulture.Name
+            Dim strCurrentCulture As String = System.Globalization.CultureInfo.CurrentUICulture.Name
             ' The UI culture is switched only for the two resource lookups and then reset.
             System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(lang)
             pass1 = RosaMain.rm.GetString("Pass1")
@@ -200,6 +202,8 @@ L0:
         Dim si As SizeF = g.MeasureString(s, stdF)
         g.DrawRectangle(p, x, y, Int(si.Width), Int(si.Height))
         g.DrawString(s, stdF, br, x, y)
+        p.Dispose()
+        br.Dispose()
     End Sub
 
     Private Sub AddP2Blend()
