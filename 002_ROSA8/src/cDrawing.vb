@@ -88,6 +88,8 @@ Public Class cDrawing
         'UPGRADE_WARNING: Couldn't resolve default property of object oProject.RO_System.Passes().SideStream. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If CDbl(oProject.RO_System.Passes.Item(1).SideStream) > 0 Then
             sngSideStream = oProject.RO_System.Passes.Item(1).SideStream
+        Else
+            sngSideStream = 0
         End If
 
         'UPGRADE_WARNING: Couldn't resolve default property of object cState.nPasses. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
