@@ -826,7 +826,7 @@ L1:
 						Case 1
 							cv = 1
 						Case 2
-							cv = 14.50377
+							cv = 0.06894757
 					End Select
 				End If
 			Case QtyType.AreaUnit
@@ -1370,9 +1370,8 @@ L0:
 		lstObject = objConfigDB.SelectNodes(strSQL)
 
 		If lstObject.Count > 0 Then
-			' The text becomes a Double by implicit conversion, which uses the current culture,
-			' unlike Val.
-			GetEleRecoveryLimitXML = lstObject.Item(0).SelectSingleNode("Recovery").InnerText
+			' Val reads the text with '.' as the decimal separator regardless of culture.
+			GetEleRecoveryLimitXML = Val(lstObject.Item(0).SelectSingleNode("Recovery").InnerText)
 		End If
 		Exit Function
 L0:
