@@ -279,7 +279,7 @@ eh:
             oSS.Component.Short_Name = "CaF2"
 
             oSS.ID = 4
-            o = mvarSpareSalts.Item("CaSO4")
+            o = mvarSpareSalts.Item("CaF2")
             If o Is Nothing Then
                 o = mvarSpareSalts.Item("default")
             End If
@@ -373,7 +373,7 @@ eh:
 
             If oSS.Concentration.Value > 0 Then
                 iSolu2 = oW.fdSoluteIndex("Mg")
-                If iSolu2 > 1 Then
+                If iSolu2 > 0 Then
                     b2 = oW.Impurities(iSolu2).Equiv_Conc.Value / oW.Impurities(iSolu2).Component.Charge / 1000
                 End If
 
@@ -993,7 +993,7 @@ eh:
                 End If
             Next iStream
 
-            If iSoluMax > 1 Then
+            If iSoluMax > 0 Then
                 ReDim oSolus(iSoluMax)
             End If
 
