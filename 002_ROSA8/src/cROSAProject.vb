@@ -446,7 +446,7 @@ EarlyNoMatch:
                             "[" & CStr(Me.Cases(cState.nCurrentCase).RO_System.Passes(1).Stages("1").PressureVessels("1").Elements(1).Effective_Surface_Area.Unit_Index) & "]")
         PrintLine(LogFile, " Element Hydraulic_Diameter: " & _
                             CStr(Me.Cases(cState.nCurrentCase).RO_System.Passes(1).Stages("1").PressureVessels("1").Elements(1).Hydraulic_Diameter.Value) & _
-                  "[" & CStr(Me.Cases(cState.nCurrentCase).RO_System.Passes(1).Stages("1").PressureVessels("1").Elements(1).Effective_Surface_Area.Unit_Index) & "]")
+                  "[" & CStr(Me.Cases(cState.nCurrentCase).RO_System.Passes(1).Stages("1").PressureVessels("1").Elements(1).Hydraulic_Diameter.Unit_Index) & "]")
         PrintLine(LogFile, " Element InterConnID: " & _
                             CStr(Me.Cases(cState.nCurrentCase).RO_System.Passes(1).Stages("1").PressureVessels("1").Elements(1).InterConnID))
         PrintLine(LogFile, " Element InterConnLength: " & _
@@ -929,7 +929,7 @@ EarlyNoMatch:
                                 "[" & CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).Effective_Surface_Area.Unit_Index) & "]")
                     PrintLine(LogFile, " Element Hydraulic_Diameter: " & _
                                 CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).Hydraulic_Diameter.Value) & _
-                                "[" & CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).Effective_Surface_Area.Unit_Index) & "]")
+                                "[" & CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).Hydraulic_Diameter.Unit_Index) & "]")
                     PrintLine(LogFile, " Element InterConnID: " & CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).InterConnID))
                     PrintLine(LogFile, " Element InterConnLength: " & CStr(Me.Cases(CStr(CurrentCase)).RO_System.Passes(nPass).Stages(nStage).PressureVessels(1).Elements(nHeap).InterConnLength))
                     PrintLine(LogFile, " Element Leaf_Length: " & _
