@@ -37,12 +37,12 @@ Public Class cROSASysCalc
             bHysteresisOrCalcILSDYet = False
             bCalcPermSplit = False
         End If
-        If (bHysteresisMode) And (Not cState.bPermeateSplit) And (Not cState.bPermeateSplitComputed) Then
+        If (bHysteresisMode) And (Not cState.bPermeateSplit) Then
             nMode = 1
             bHysteresisOrCalcILSDYet = True
             bCalcPermSplit = False
         End If
-        If (Not bHysteresisMode) And (Not cState.bPermeateSplit) And (Not cState.bPermeateSplitComputed) Then
+        If (Not bHysteresisMode) And (cState.bPermeateSplit) And (Not cState.bPermeateSplitComputed) Then
             nMode = 1
             bHysteresisOrCalcILSDYet = False
             bCalcPermSplit = False
