@@ -69,6 +69,7 @@ handler:
             "This may be corrected by selecting a valid path for output files from the Files and Folders form under the Options menu."
         MessageBox.Show(errMsg, "ROSA File Manager", MessageBoxButtons.OK, MessageBoxIcon.Error)
         EH.LogError(Err, "cReport:CreateReport")
+        If Not xw Is Nothing Then xw.Close()
     End Sub
 
     ''' <summary>
@@ -171,7 +172,7 @@ handler:
 
         'Case Notes
         c = Results.CreateElement("CaseNotes")
-        c.InnerText = oProject(CStr(cState.nCurrentCase)).Note
+        c.InnerText = oProject(CStr(iCase)).Note
         If oProject(CStr(iCase)).bHysteresis Then
             c.InnerText &= " (High Temperature Effect is Active - Maximum Temperature = " & oProject(CStr(iCase)).HysteresisMaxTemp.Value.ToString("0.0") & " " & oProject.sTemperatureUnit & ")"
         End If
@@ -540,8 +541,7 @@ handler:
                 c.AppendChild(p1)
 
                 p1 = Results.CreateElement("ConcentrateImpurities")
-                ' AddImpurityToStage adds free NH3 into the NH4 concentration stored on the stream
-                ' it is given, not only into the text written out.
+                ' AddImpurityToStage reports NH4 with free NH3 added, without changing the stream.
                 AddImpurityToStage(oProject(CStr(iCase)), p1, objStage.Concentrate_Stream, objPass.ID, objStage.ID)
                 c.AppendChild(p1)
 
@@ -567,8 +567,8 @@ handler:
                 ndpAve = (nPassFeedPressure + nPassConPressure) / 2
                 ndpAve = ndpAve - ((nPassFeedOsmoticP + nPassConOsmoticP) / 2 - nPassPermOsmoticP)
                 ' Each stage's NDP is weighted by its element count (PVs times elements in the
-                ' first vessel), so the pass mean is element-weighted.
-                nTotalNDP = nTotalNDP + (ndpAve * (objStage.Num_PVs * objStage.PressureVessels(1).Elements.Count))  'multiply by total number PVs in pass
+                ' first vessel, one fewer as in the pass summary under split), so the pass mean is element-weighted.
+                nTotalNDP = nTotalNDP + (ndpAve * (objStage.Num_PVs * (objStage.PressureVessels(1).Elements.Count - If(objPass.ID = 1 And objStage.ID = 1 And cState.bPermeateSplit, 1, 0))))  'multiply by total number PVs in pass
 
                 p2.AppendChild(c)
             Next
@@ -645,7 +645,7 @@ handler:
                     End If
                 Next
                 c.SetAttribute("Boron", FormatThis(nBoron * 10.81, "#####0.00"))
-                oProject(CStr(cState.nCurrentCase)).RO_System.FeedBoron = nBoron * 10.81
+                oProject(CStr(iCase)).RO_System.FeedBoron = nBoron * 10.81
                 p1.AppendChild(c)
             Else 'get feed to pass 2
                 c = Results.CreateElement("RawFeed")       ' Permeate from Pass 1 is treated as a "raw feed" for Pass 2
@@ -664,7 +664,8 @@ handler:
                 nBoron = 0.0
 
                 For Each objImpurity In Pass1Con.permeate_stream.Impurities
-                    c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value, "#####0.00"))
+                    ' The same stream as pass 1's permeate, so NH4 is reported with free NH3 added too.
+                    c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
                     If objImpurity.Component.Short_Name = "H3BO3" Then
                         nBoron += objImpurity.Concentration.Value / 61.83
                     End If
@@ -867,10 +868,8 @@ handler:
             nBoron = 0.0
 
             For Each objImpurity In objPass.permeate_stream.Impurities
-                ' Pass permeate NH4 is reported with free NH3 added, and the sum is stored back on
-                ' the impurity.
-                If objImpurity.Component.Short_Name = "NH4" Then objImpurity.Concentration.Value += cAmmonium.FreeNH3
-                c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value, "#####0.00"))
+                ' Pass permeate NH4 is reported with free NH3 added.
+                c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
                 If objImpurity.Component.Short_Name = "H3BO3" Then
                     nBoron += objImpurity.Concentration.Value / 61.83
                 End If
@@ -1231,7 +1230,7 @@ handler:
             Next
             StreamXML.SetAttribute("Boron", FormatThis(nBoron * 10.81, "#####0.00"))
             ' The boron figure is also stored as the system permeate boron.
-            oProject(CStr(cState.nCurrentCase)).RO_System.PermeateBoron = nBoron * 10.81
+            oProject(CStr(iCase)).RO_System.PermeateBoron = nBoron * 10.81
             xn.AppendChild(StreamXML)
 
         Else
@@ -1280,13 +1279,13 @@ handler:
                 End If
                 If objImpurity.Component.Short_Name = "H2CO3" Then
                     tmp = objImpurity.Concentration.Value * 44 / 62 * CombFF  'combined flow impurities (H2CO3 converted to equivalent CO2)
-                    tmp = tmp + ImpurityConc * xPass.permeate_stream.Flow.Value  'permeate impurities
+                    tmp = tmp + ImpurityConc * 44 / 62 * xPass.permeate_stream.Flow.Value  'permeate impurities
                     tmp = (tmp / (CombFF + xPass.permeate_stream.Flow.Value))   'total impurities / total flow
                     StreamXML.SetAttribute("CO2", FormatThis(tmp, "#####0.00")) ' ave conc for combined stream
                 End If
             Next
             StreamXML.SetAttribute("Boron", FormatThis(nBoron * 10.81, "#####0.00"))
-            oProject(CStr(cState.nCurrentCase)).RO_System.PermeateBoron = nBoron * 10.81
+            oProject(CStr(iCase)).RO_System.PermeateBoron = nBoron * 10.81
             xn.AppendChild(StreamXML)
 
         End If
@@ -1422,9 +1421,8 @@ handler:
         End If
         nBoron = 0.0
         For Each objImpurity In objStream.Impurities
-            ' The free NH3 is added into the stream's own NH4 value before it is written.
-            If objImpurity.Component.Short_Name = "NH4" Then objImpurity.Concentration.Value += cAmmonium.FreeNH3
-            objElement.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value, "#####0.00"))
+            ' The free NH3 is added to the NH4 value that is written.
+            objElement.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
             If objImpurity.Component.Short_Name = "H3BO3" Then
                 nBoron += objImpurity.Concentration.Value / 61.83
             End If
