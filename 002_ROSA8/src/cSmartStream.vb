@@ -411,7 +411,6 @@ Err_Catcher:
         pn1.Dispose()
         pn.Dispose()
         pnD.Dispose()
-        objGraphics.Dispose()
     End Sub
 
 End Class
@@ -453,6 +452,7 @@ Public Class cSmartStream
             myBlend.Positions = intPositions
             lngbrush.Blend = myBlend
             e.Graphics.FillRectangle(lngbrush, re)
+            lngbrush.Dispose()
 
         End If
     End Sub
@@ -492,6 +492,5 @@ Public Class cSmartValve
         objGraphics.DrawLine(pn, 0, CInt(Height - 2), Me.Width, 0)
         objGraphics.DrawLine(pn, 0, 0, Me.Width, CInt(Me.Height - 1))
         pn.Dispose()
-        objGraphics.Dispose()
     End Sub
 End Class
