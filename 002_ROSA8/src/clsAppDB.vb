@@ -90,6 +90,9 @@ ErrHandler:
         ' The query text is shown with the error to identify the lookup that failed.
         MessageBox.Show("*Exception in clsAppDB:AssignElementDataAccess: " & Err.Description & vbCrLf & sQuery, "SPECIAL ELEMENTS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         RosaMain.EH.colMsg.Add(Err.Description)
+        If Not dr Is Nothing Then dr.Close()
+        If Not cmeEle Is Nothing Then cmeEle.Dispose()
+        If Not eConn Is Nothing Then eConn.Close()
     End Sub
 
     ''' <summary>
@@ -381,5 +384,7 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         RosaMain.EH.colMsg.Add(Err.Description)
+        If Not dr Is Nothing Then dr.Close()
+        If Not cmeMemDepend Is Nothing Then cmeMemDepend.Dispose()
     End Sub
 End Class
