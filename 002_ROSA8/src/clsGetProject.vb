@@ -201,8 +201,8 @@ L0:
                         objProjectItem.PressureDrop.Value = objProjectItem.PressureDrop.Value * cState.dPSItoBAR
                     End If
                 End If
-                ' GetPassStages reads this field, and it runs only after the case loop has
-                ' finished. It therefore sees the pressure drop stored for the last case read.
+                ' GetPassStages reads this field after the case loop has finished; GetPassData
+                ' sets it again to each case's own pressure drop before loading stages.
                 dPd = objProjectItem.PressureDrop.Value
                 objProjectItem.PressureDrop.Unit_Index = objProject.Press_Unit_Idx
                 objProjectItem.PressureDrop.Unit = objProject.sPressUnit
@@ -220,16 +220,16 @@ L0:
                 End If
                 If Not oNode.SelectSingleNode("BatchMinTemp") Is Nothing Then
                     objProjectItem.BatchMinTemp.Value = CDbl(oNode.SelectSingleNode("BatchMinTemp").InnerText)
-                    objProjectItem.BatchMinTemp.Unit_Index = objProject.Flow_Unit_Idx
-                    objProjectItem.BatchMinTemp.Unit = objProject.sFlowUnit
+                    objProjectItem.BatchMinTemp.Unit_Index = objProject.Temperature_Unit
+                    objProjectItem.BatchMinTemp.Unit = objProject.sTemperatureUnit
                 Else
                     objProjectItem.BatchMinTemp.Value = 0
                 End If
 
                 If Not oNode.SelectSingleNode("BatchMaxTemp") Is Nothing Then
                     objProjectItem.BatchMaxTemp.Value = CDbl(oNode.SelectSingleNode("BatchMaxTemp").InnerText)
-                    objProjectItem.BatchMaxTemp.Unit_Index = objProject.Flow_Unit_Idx
-                    objProjectItem.BatchMaxTemp.Unit = objProject.sFlowUnit
+                    objProjectItem.BatchMaxTemp.Unit_Index = objProject.Temperature_Unit
+                    objProjectItem.BatchMaxTemp.Unit = objProject.sTemperatureUnit
                 Else
                     objProjectItem.BatchMaxTemp.Value = 0
 
@@ -289,7 +289,7 @@ L0:
                 objProjectItem.WaterFed.Pressure.Unit = getUnitDesc(objProject.Press_Unit_Idx, goPUnit)
                 objProjectItem.WaterFed.Temperature.Unit_Index = objProject.Temperature_Unit
                 cState.nTemperatureUnitIndex = objProject.Temperature_Unit
-                objProjectItem.WaterFed.Temperature.Unit = getUnitDesc(objProject.Flow_Unit_Idx, goTempUnit)
+                objProjectItem.WaterFed.Temperature.Unit = getUnitDesc(objProject.Temperature_Unit, goTempUnit)
                 cState.sTemperatureUnit = objProjectItem.WaterFed.Temperature.Unit
 
 
@@ -567,6 +567,7 @@ L0:
                     oPass.PermeateSplitFlow.Unit_Index = nFlowUnitIndex
 
                     ' Stages are loaded before the pass is added under the key of its pass number.
+                    dPd = objProjectItem.PressureDrop.Value
                     Call GetPassStages(lngProjectID, objProjectItem.ItemNum, oPass)
                     objProjectItem.RO_System.Passes.Add(oPass, CStr(lPassNum))
                 End If
