@@ -228,7 +228,9 @@ Public Class clsRunCalcs
             Else
                 fdPermSplit.ShowDialog()
             End If
-            If fdPermSplit.bCancel = True Then Return False
+            Dim bPermSplitCancel As Boolean = fdPermSplit.bCancel
+            fdPermSplit.Dispose()
+            If bPermSplitCancel = True Then Return False
 
             ' Setting this flag makes the next call take the Else branch, which rebuilds the pass
             ' 1 flows from the split.
@@ -388,6 +390,7 @@ Public Class clsRunCalcs
         Else
             sName = Trim(oProject.Proj_Name)
         End If
+        sName = HTMLFile(sName)
 
         If cState.bSaveOutputFilesInDefaultFolder Then
             ' ItemNum is padded to two digits. For example, name "Plant" with item 3 gives
