@@ -44,6 +44,11 @@ Public Class frmBatchInput
         ' Any error shows the message box and skips the remaining steps, leaving the later
         ' controls at their designer defaults.
         On Error GoTo L0
+        Dim bSaved(28) As Boolean
+        Dim i As Integer
+        For i = 0 To 28
+            bSaved(i) = oCase.bOutputs(i)
+        Next
         SysCheckAll()
         ' A single pass disables every pass 2 input. Any other count is treated as two passes, and
         ' pass 2 values are loaded.
@@ -83,6 +88,12 @@ Public Class frmBatchInput
         dMaxT = oCase.BatchMaxTemp.Value
         dInc = oCase.BatchTempIncrement
         dStep = oCase.BatchTempStep
+        ' A case with no saved selection keeps the checked-all defaults.
+        If Array.IndexOf(bSaved, True) >= 0 Then
+            For i = 0 To 28
+                oCase.bOutputs(i) = bSaved(i)
+            Next
+        End If
         ' Feed temperature and pass 1 feed factor are forced on before the checkboxes are loaded,
         ' so both are always reported.
         oCase.bOutputs(0) = True ' feed temperature
@@ -212,13 +223,13 @@ L0:
         End If
     End Sub
     Private Sub txtMaxTemp_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMaxTemp.Leave
-        ' Invalid text is cleared and focus returned. Leaving this box does not recompute the
-        ' increment; that happens when the step or feed-factor boxes are left.
+        ' Invalid text is cleared and focus returned. A valid value recomputes the increment.
         If Not IsNumeric(txtMaxTemp.Text) Then
             txtMaxTemp.Text = ""
             txtMaxTemp.Focus()
             Exit Sub
         End If
+        Call ComputeInc()
     End Sub
     Private Sub txtMinTemp_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMinTemp.Leave
         If Not IsNumeric(txtMinTemp.Text) Then
@@ -226,6 +237,7 @@ L0:
             txtMinTemp.Focus()
             Exit Sub
         End If
+        Call ComputeInc()
     End Sub
     Private Sub SysCheckAll()
         chkFeedTemp.Checked = True
@@ -440,7 +452,7 @@ L0:
         End If
         ' A low value above the high value is rejected. Equal values are allowed and mean a single
         ' feed factor.
-        If CDbl(txtP1FFLow.Text) > CDbl(txtP1FFHi.Text) Then
+        If IsNumeric(txtP1FFHi.Text) AndAlso CDbl(txtP1FFLow.Text) > CDbl(txtP1FFHi.Text) Then
             txtP1FFLow.Text = ""
             txtP1FFLow.Focus()
             Call Hysteresis(False)
@@ -449,7 +461,7 @@ L0:
 
         ' And binds tighter than Or, so this reads as (low < high And type 7) Or type 8. For water
         ' type 8 the high-temperature controls are enabled even when low equals high.
-        If (CDbl(txtP1FFLow.Text) < CDbl(txtP1FFHi.Text)) And (oCase.RO_System.Passes.Item(1).feed_stream.Water_Type_ID = 7) Or _
+        If (IsNumeric(txtP1FFHi.Text) AndAlso CDbl(txtP1FFLow.Text) < CDbl(txtP1FFHi.Text)) And (oCase.RO_System.Passes.Item(1).feed_stream.Water_Type_ID = 7) Or _
                                                               (oCase.RO_System.Passes.Item(1).feed_stream.Water_Type_ID = 8) Then Call Hysteresis(True) ' seawater
         oCase.BatchP1FFLow = CDbl(txtP1FFLow.Text)
 
@@ -472,7 +484,7 @@ L0:
         End If
         ' Pass 2 uses the same low-versus-high rule as pass 1 but never touches the
         ' high-temperature controls.
-        If CDbl(txtP2FFLow.Text) > CDbl(txtP2FFHi.Text) Then
+        If IsNumeric(txtP2FFHi.Text) AndAlso CDbl(txtP2FFLow.Text) > CDbl(txtP2FFHi.Text) Then
             txtP2FFLow.Text = ""
             txtP2FFLow.Focus()
             Exit Sub
