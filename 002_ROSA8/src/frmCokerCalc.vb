@@ -308,7 +308,12 @@ L0:
         txtP2Flux.Text = dP2Flux.ToString("0.00")
         txtP1PermSplit.Text = (dSplitPct * 100).ToString("0.00")
         lblPermSplitFlow.Text = ""
-        txtFinalPerm.Text = dP2Perm.ToString("0.00")
+        If bTwoPass Then
+            dFinalPerm = dP2Perm + dSplitPct * dP1Perm + dBlendFlow
+        Else
+            dFinalPerm = dP1Perm + dBlendFlow
+        End If
+        txtFinalPerm.Text = dFinalPerm.ToString("0.00")
 
         chkLockP1F.Checked = False
         chkLockP1R.Checked = False
@@ -608,20 +613,22 @@ L0:
             
             'pass 1 perm =p2 feed
             'dP2Feed  + split flow + blend flow
-            If dP1Perm >= dP1Feed Then
+            dP1Feed = CType(txtP1Feed.Text, Double)
+            ' Pass 2 feed is the part of pass 1 permeate left after the split, so the split is
+            ' undone by dividing. For example, a pass 2 feed of 90 with a 10% split gives a
+            ' pass 1 permeate of 90 / 0.9 = 100. Once ReupdateSplitFlow has run, the split
+            ' percent range check keeps the divisor above zero.
+            Dim dNewP1Perm As Double = dP2Feed / (1 - dSplitPct)
+            ' With blending on, the split percent has been forced to 0, so the blend is added
+            ' back instead. For example, a pass 2 feed of 90 plus a blend of 10 gives 100.
+            If dBlendFlow > 0 Then dNewP1Perm = dP2Feed + dBlendFlow
+            If dNewP1Perm >= dP1Feed Then
                 lblMsg.Text = "Pass 1 permeate cannot exceed pass 1 feed!"
                 If System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN" Then lblMsg.Text = rm.GetString("P1PermLessThanFeed")
                 txtP2Perm.Focus()
                 Exit Sub
             Else
-                ' Pass 2 feed is the part of pass 1 permeate left after the split, so the split is
-                ' undone by dividing. For example, a pass 2 feed of 90 with a 10% split gives a
-                ' pass 1 permeate of 90 / 0.9 = 100. Once ReupdateSplitFlow has run, the split
-                ' percent range check keeps the divisor above zero.
-                dP1Perm = dP2Feed / (1 - dSplitPct)
-                ' With blending on, the split percent has been forced to 0, so the blend is added
-                ' back instead. For example, a pass 2 feed of 90 plus a blend of 10 gives 100.
-                If dBlendFlow > 0 Then dP1Perm = dP2Feed + dBlendFlow
+                dP1Perm = dNewP1Perm
                 txtP1Perm.Text = dP1Perm.ToString("0.00")
             End If
 
@@ -1009,6 +1016,13 @@ L0:
             dP2Perm = CType(txtP2Perm.Text, Double)
         Else 'from the button
             dP2Perm = 0
+        End If
+
+        If Not IsNumeric(txtP1PermSplit.Text) Then
+            lblMsg.Text = "Invalid entry for split percent."
+            If System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN" Then lblMsg.Text = rm.GetString("InvalidSplit")
+            txtP1PermSplit.Focus()
+            Exit Sub
         End If
 
         ReupdateSplitFlow()
