@@ -5,6 +5,8 @@ Public Class frmFolders
     ''' rbSaveDef would replace sCurrentTargetOutputFolder with the default folder on every open.
     ''' </summary>
     Private bFormLoaded As Boolean
+    'Folder shown in lblPath, kept so it can be restored when rbSaveIn is checked again
+    Private sSpecifiedOutputFolder As String
     'bFormLoaded used to determine whether form has fully loaded, so that
     'the radio button changed event doesn't get called as needed
 
@@ -44,6 +46,7 @@ Public Class frmFolders
         If cState.bSaveOutputFilesInSpecifiedFolder Then
             rbSaveIn.Checked = True
             lblPath.Text = cState.sCurrentTargetOutputFolder
+            sSpecifiedOutputFolder = cState.sCurrentTargetOutputFolder
         End If
 
         ' Must stay last so the Checked changes above are ignored by the handlers.
@@ -87,6 +90,7 @@ Public Class frmFolders
         If res = Windows.Forms.DialogResult.OK Then
             lblPath.Text = fdlg1.SelectedPath
             cState.sCurrentTargetOutputFolder = fdlg1.SelectedPath
+            sSpecifiedOutputFolder = fdlg1.SelectedPath
         End If
     End Sub
 
@@ -140,7 +144,8 @@ Public Class frmFolders
     End Sub
 
     ''' <summary>
-    ''' sCurrentTargetOutputFolder is not changed here. A folder is set only through btnBrowse1.
+    ''' A new folder is chosen only through btnBrowse1. Here sCurrentTargetOutputFolder is set back
+    ''' to the folder shown in lblPath, if one was loaded or chosen.
     ''' </summary>
     Private Sub rbSaveIn_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbSaveIn.CheckedChanged
         If bFormLoaded = False Then Exit Sub
@@ -148,6 +153,9 @@ Public Class frmFolders
             cState.bSaveOutputFilesInDefaultFolder = False
             cState.bSaveOutputFilesInSameAsInputFileFolder = False
             cState.bSaveOutputFilesInSpecifiedFolder = True
+            If sSpecifiedOutputFolder IsNot Nothing Then
+                cState.sCurrentTargetOutputFolder = sSpecifiedOutputFolder
+            End If
         End If
         btnBrowse1.Focus()
     End Sub
