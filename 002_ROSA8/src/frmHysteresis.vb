@@ -56,6 +56,7 @@ Partial Public Class frmHysteresis
             CheckTemp = False
             lblMsg.Visible = True
             chkOn.Checked = False
+            bHysteresis = False
         End If
 
     End Function
