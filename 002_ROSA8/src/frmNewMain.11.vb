@@ -25,7 +25,7 @@ Partial Public Class frmNewMain
             If intRes = MsgBoxResult.Yes Then
                 ' Entries outside 0 to 100 prompt again; a non-numeric entry, including Cancel,
                 ' leaves without adding a feed and puts the previous number back, as No does.
-                Do While IsNothing(vPct) Or (CInt(vPct) > 100 Or CInt(vPct) <= 0)
+                Do While IsNothing(vPct) Or (CDbl(vPct) > 100 Or CDbl(vPct) <= 0)
                     vPct = InputBox("Enter feed percentage.", "NEW FEED", 10)
                     If Not (IsNumeric(vPct)) Then udFeedStreams.Value = nOldTot : Exit Sub
                     sPct = CDbl(vPct) / 100
@@ -128,6 +128,8 @@ L0:
                     dblTDS = LoadTotalIons()
                 Else
                     ' When the recalculation is rejected, the box shows the stored pH again.
+                    oProject(cState.nCurrentCase).WaterFeeds.Item(cState.nCurrentFeed).pH = dblTDS
+                    oProject(cState.nCurrentCase).CalWaterMixture("ChangeFeedPH")
                     txtFeedPh.Text = oProject(cState.nCurrentCase).WaterFeeds.Item(cState.nCurrentFeed).pH
                 End If
             End If
@@ -362,10 +364,10 @@ L0:
         strPct = Me.txtFeedPct.Text
         If IsNumeric(strPct) Then
             If oProject(cState.nCurrentCase).WaterFeeds.Count > 1 Then
-                If CDbl(strPct) <= 100 Then
+                If CDbl(strPct) <= 100 And CDbl(strPct) > 0 Then
                     RecalcFeedPct(strPct, cState.nCurrentFeed)
                 Else
-                    MessageBox.Show("Feed percentage must be less than 100.", "Feed Water", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show("Feed percentage must be greater than 0 and not more than 100.", "Feed Water", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
             ElseIf oProject(cState.nCurrentCase).WaterFeeds.Count = 1 Then
                 ' A single feed always carries the whole flow, whatever was typed.
