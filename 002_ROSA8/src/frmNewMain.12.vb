@@ -206,6 +206,7 @@ L1:
         Dim blnError As Boolean
         Dim dblOldTemp, dblValue As Double
         Dim strError As String
+        On Error GoTo L0
         strError = txtFeedTemp.Text
         dblOldTemp = oProject.Item(CStr(cState.nCurrentCase)).WaterFeeds.Item(cState.nCurrentFeed).Temperature.Value
 
@@ -234,6 +235,9 @@ L1:
         If cState.nCurrentFeed = 0 Then cState.nCurrentFeed = 1
         'Change feed temperature to make conductivity corrected to 25C
         Call ChangeFeedTempEntry(dblValue)
+        Exit Sub
+L0:
+        RosaMain.EH.LogError(Err, "frmMain:UpdateFeedTemp")
     End Sub
     ''' <summary>
     ''' Stores a new feed temperature for the current case and feed. In ion-entry mode it also
