@@ -35,6 +35,13 @@ Partial Public Class frmNewMain
                 MessageBox.Show(sMsg, "pH", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 oProject.Item(cState.nCurrentCase).Fed_Adjusted.pH = oProject.Item(cState.nCurrentCase).WaterFed.pH
                 oProject.Item(cState.nCurrentCase).Dosing_Chem.RName = sChem
+                lChemID = RosaMain.goRosa.GetDescID(goDosingChems, sChem)
+                oProject.Item(cState.nCurrentCase).Dosing_Chem.ID = lChemID
+                With oProject.Item(cState.nCurrentCase)
+                    oChem = .Dosing_Chem
+                    Call GetIonsFromChemical(oChem, mstrDosingCatIon, mstrDosingAnion)
+                    .Dosing_Chem = oChem
+                End With
                 txtScalePh.Text = oProject.Item(cState.nCurrentCase).Fed_Adjusted.pH
                 Call CalcScaleConc("cboScalingDosingChem")
             Else
@@ -294,9 +301,9 @@ ERROR_HANDLER:
 
     End Sub
     Private Sub TabControl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.Click
-        Dim tip As New ToolTip
-        Dim tip2 As New ToolTip
-        Dim tip3 As New ToolTip
+        Static tip As New ToolTip
+        Static tip2 As New ToolTip
+        Static tip3 As New ToolTip
         Dim scaleAdjustmentExplaination As String = ""
         Dim strLogo As String
         Dim strText As String = ""
@@ -320,6 +327,7 @@ ERROR_HANDLER:
         Dim i, k As Short, nCount As Short, nPasses As Short
         Dim m As Short, nNumBatchRows As Short, nNumFFCombos As Short
         Dim oBatchOutput As frmBatchOutput
+        Dim bBatchCanceled As Boolean
 
         Select Case Me.TabControl1.SelectedIndex
 
@@ -332,7 +340,7 @@ ERROR_HANDLER:
                 ' streams it is read-only and a tooltip explains why.
                 If oProject.Item(cState.nCurrentCase).WaterFeeds.Count = 1 Then
                     txtScalingTemp.ReadOnly = False
-                    tip.Dispose()
+                    tip.RemoveAll()
                 Else
                     txtScalingTemp.ReadOnly = True
                     tip.SetToolTip(txtScalingTemp, "Temperature cannot be changed here because there is more than one feed stream.")
@@ -357,7 +365,7 @@ ERROR_HANDLER:
 
                 If oProject.Item(cState.nCurrentCase).WaterFeeds.Count = 1 Then
                     txtOpTemp.ReadOnly = False
-                    tip2.Dispose()
+                    tip2.RemoveAll()
                 Else
                     txtOpTemp.ReadOnly = True
                     tip2.SetToolTip(txtOpTemp, "Temperature cannot be changed here because there is more than one feed stream.")
@@ -430,10 +438,10 @@ ERROR_HANDLER:
                     dPassFoulingFactors(2, 1) = oProject.Item(cState.nCurrentCase).BatchP2FFLow
                     dPassFoulingFactors(2, 2) = oProject.Item(cState.nCurrentCase).BatchP2FFHi
 
-                    ' A second combination is added only when pass 1's low and high factors
-                    ' differ. Pass 2's range alone never adds one.
+                    ' A second combination is added when the low and high factors of any
+                    ' pass in use differ.
                     nNumFFCombos = 1
-                    If dPassFoulingFactors(1, 1) <> dPassFoulingFactors(1, 2) Then
+                    If dPassFoulingFactors(1, 1) <> dPassFoulingFactors(1, 2) OrElse (nPasses = 2 AndAlso dPassFoulingFactors(2, 1) <> dPassFoulingFactors(2, 2)) Then
                         nNumFFCombos = 2
                     End If
 
@@ -454,13 +462,14 @@ ERROR_HANDLER:
                     ' example, min 10, increment 5 and step 3 give 10, 15, 20, 25 and 30.
                     cState.dTemperature = oProject.Item(cState.nCurrentCase).BatchMinTemp.Value
                     For m = 1 To CShort(oProject.Item(cState.nCurrentCase).BatchTempStep + 2)
-                        ' Cancel is checked only between temperatures. Leaving here skips the
-                        ' restore below.
+                        ' Cancel is checked only between temperatures. Leaving here still runs
+                        ' the restore below.
                         If bCancelBatch Then
                             Me.ToolStripStatusLabel3.Text = "Batch run canceled."
                             Me.ToolStripProgressBar1.Value = 0
                             bCancelBatch = False
-                            Exit Sub
+                            bBatchCanceled = True
+                            Exit For
                         End If
                         For i = 1 To nNumFFCombos
                             For k = 1 To nPasses
@@ -502,6 +511,9 @@ ERROR_HANDLER:
                         oProject.Item(cState.nCurrentCase).RO_System.Passes(2).permeate_stream.Flow.Value = dRestoreOriginalP2PermFlow
                         oProject.Item(cState.nCurrentCase).RO_System.Passes(2).Recovery = dRestoreOriginalP2Recovery
                         oProject.Item(cState.nCurrentCase).RO_System.Passes(2).Ave_Flux.Value = dRestoreOriginalP2PermFlux
+                    End If
+                    If bBatchCanceled Then
+                        Exit Sub
                     End If
                     Me.ToolStripProgressBar1.Value = 0
                     Me.ToolStripStatusLabel3.Text = "Ready..."
