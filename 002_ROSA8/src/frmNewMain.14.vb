@@ -315,7 +315,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Dim nStages As Short = oProject(cState.nCurrentCase).RO_System.Passes(cState.nCurrentPass).Stages.Count
         Dim sElement As String, sMsg As String
-        If intNum <= nStages Then
+        If intNum < nStages Then
             ' Stages are removed one at a time until the count reaches intNum. A non-empty message
             ' from RmStageinPass stops the loop and is shown to the user.
             Do
