@@ -7,6 +7,8 @@ Imports System.Data.OleDb
 Partial Public Class frmNewMain
     Inherits System.Windows.Forms.Form
 
+    Private m_DegasTip As System.Windows.Forms.ToolTip
+
 
     ''' <summary>
     ''' Pass 1 changes only the dosing amount unit. The chemical name and ID are stored only for
@@ -385,7 +387,14 @@ ErrHandler:
             txtPctDegas.Enabled = True
             ' The shared input box is moved next to whichever degas option is checked.
             txtPctDegas.Top = rbPctCarbonRem.Top - 4
-            tip = New ToolTip()
+
+            If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption <> 1 Then
+                txtPctDegas.Text = sNone
+                oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0.0#
+            End If
+
+            If m_DegasTip Is Nothing Then m_DegasTip = New ToolTip()
+            tip = m_DegasTip
             tip.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 1
 
@@ -421,7 +430,8 @@ ErrHandler:
                 oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0.0#
             End If
 
-            tip = New ToolTip()
+            If m_DegasTip Is Nothing Then m_DegasTip = New ToolTip()
+            tip = m_DegasTip
             tip.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
 
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 2
@@ -606,6 +616,7 @@ ErrHandler:
             If sP2BoosterPump = "1" Or sP2BoosterPump = "0" Then Call SystemValuesState(False)
 
         End If
+        CokerCalcForm.Dispose()
         ' The diagram is redrawn even when the calculator is cancelled.
         cState.bDraw = True
         DrawConfiguration("InvokeCokerCalc")
@@ -613,6 +624,7 @@ ErrHandler:
 
 ErrHandler:
 
+        If Not CokerCalcForm Is Nothing Then CokerCalcForm.Dispose()
         RosaMain.EH.LogError(Err, "frmMain:InvokeCokerCalc")
 
     End Sub
