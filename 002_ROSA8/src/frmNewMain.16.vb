@@ -130,7 +130,7 @@ Err_Renamed:
 	
 		If sErr > "" Then
 			If IsItWarning = False Then
-				txtScalingTemp.Text = CStr(dCurTmp_DialogBox)
+				txtScalingTemp.Text = CStr(dTempBeforeChange)
 				MsgBox(sErr,  , "Wrong Temperature")
 				txtOpTemp.Text = txtScalingTemp.Text
 				Exit Sub
@@ -235,7 +235,7 @@ Err_Renamed:
 			
 			'VB6 UPGRADE NOTE: ENABLE property is enabled instead (Visible)
 			txtPass2ConcFlow.Enabled = True
-			txtPass1ConcFlow.Focus()
+			txtPass2ConcFlow.Focus()
 			btnSetMaxPassRecycle.Enabled = True
 			
 			cState.bP2C_P1F = True
