@@ -511,11 +511,13 @@ UFPErr:
             If dblFeedP > 2000 Then
                 MsgBox("The requested applied pressure was substantially higher than maximum recommended operating pressure.")
                 txtFeedPress.Text = Trim(Str(oProject(cState.nCurrentCase).RO_System.Passes(cState.nCurrentPass).Stages(cState.nCurrentStage).BoosterPump.Pressure.Value))
+                Exit Sub
             End If
         Else    'bar
             If dblFeedP * 14.5038 > 2000 Then
                 MsgBox("The requested applied pressure was substantially higher than maximum recommended operating pressure.")
                 txtFeedPress.Text = Trim(Str(oProject(cState.nCurrentCase).RO_System.Passes(cState.nCurrentPass).Stages(cState.nCurrentStage).BoosterPump.Pressure.Value))
+                Exit Sub
             End If
         End If
 
