@@ -183,6 +183,7 @@ Partial Public Class frmNewMain
         ' waits until it closes.
         formMgr = New frmCaseMgr(oProject)
         formMgr.ShowDialog()
+        formMgr.Dispose()
         ' Moved cases change places: the case now at the current place is shown.
         CaseChanged()
 
