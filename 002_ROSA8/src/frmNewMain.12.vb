@@ -425,12 +425,12 @@ L0:
         ' 20070209, resets the frame back to Click2DoseOption = 0 without chemical generated from Cal_>ScaleUnPrecip.
         oProject.Item(CStr(cState.nCurrentCase)).Dosing_Chem.RName = "" ' Set dosing chemical to no chemical dosing
         strError = ChkScaleNOChem(intIndexCa)
-        ' On a check failure, the scaling pH is cleared and focus moves there, and no calculation
-        ' runs. The scaling message is refreshed either way.
+        ' On a check failure, the temperature or recovery named by the check is cleared and focus
+        ' moves there, and no calculation runs. The scaling message is refreshed either way.
         If Trim(strError) > "" Then
-            txtScalePh.Text = ""
+            If intIndexCa = 1 Then txtScalingTemp.Text = "" Else txtScalingRecovery.Text = ""
             MsgBox(strError)
-            txtScalePh.Focus()
+            If intIndexCa = 1 Then txtScalingTemp.Focus() Else txtScalingRecovery.Focus()
         Else
             CalScaleNoChem()
         End If

@@ -27,7 +27,7 @@ Partial Public Class frmNewMain
 
         sMsg = ChkScaleSoftening(idx)
         If sMsg > "" Then
-            MsgBox("Enter leakage value for calcium ion.")
+            MsgBox(sMsg)
             Exit Sub
         End If
 
@@ -256,9 +256,9 @@ EH:
 
         sMsg = ChkScaleNOChem(idx)
         If sMsg > "" Then
-            txtCaLeak.Text = ""
-            MsgBox("Enter leakage value for calcium ion.")
-            txtCaLeak.Focus()
+            If idx = 1 Then txtScalingTemp.Text = "" Else txtScalingRecovery.Text = ""
+            MsgBox(sMsg)
+            If idx = 1 Then txtScalingTemp.Focus() Else txtScalingRecovery.Focus()
             Exit Sub
         End If
 
@@ -513,9 +513,8 @@ EH:
 
         nID = oProject(CStr(cState.nCurrentCase)).WaterFed.Water_Type_ID
 
-        ' Only en-US and zh-CN fill the list. Under any other culture the list stays empty and the
-        ' stored water type name is "".
-        Select Case (System.Globalization.CultureInfo.CurrentCulture.Name)
+        ' zh-CN uses the resource names. Every other culture uses the en-US descriptions.
+        Select Case (If(System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN", "zh-CN", "en-US"))
             Case "en-US" ' Select branch on language.
                 For Each drWaterType As DataRow In dr
                     oList.Add(New clsListItem(CStr(drWaterType("Description")), CStr(drWaterType("Index"))))
