@@ -159,7 +159,7 @@ errH:
         Dim sUnit As String
         stitle = "Stiff & Davis Index"
         If System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN" Then
-            stitle = rm.GetString("SDI") & "(" & sUnit & ")"
+            stitle = rm.GetString("SDI")
         End If
         ScalingT.AddRow(stitle, Format(o.WaterFed.StiffDavis, "0.000"), Format(o.Fed_Adjusted.StiffDavis, "0.000"), Format(o.Fed_Rejected.StiffDavis, "0.000"), "0")
         sUnit = oProject.Item(CStr(cState.nCurrentCase)).WaterFed.TDS.Unit
