@@ -60,9 +60,9 @@ Partial Public Class frmNewMain
       End If
     Next
 
-    ' The arrays are sized from the larger of the two data-entered counts; index 0 is never filled
+    ' The arrays are sized from the larger of the two impurity counts; index 0 is never filled
     ' because impurity positions start at 1.
-    iArraySize = IIf(iNumberDataCalculated < iNumberDataEntry, iNumberDataEntry, iNumberDataCalculated)
+    iArraySize = IIf(iOPSize < iPISize, iPISize, iOPSize)
 
     nDensity = 13
     ReDim mstrppMCaCO3(0 To iArraySize)
@@ -82,7 +82,7 @@ Partial Public Class frmNewMain
 
     For incCtr = 1 To oW.Impurities.Count
       If oW.Impurities(incCtr).Component.DataEntry = ComponentType.DataEntered Then
-        If Trim(o.Impurities(incCtr).Component.Short_Name) = "H3BO3" Then
+        If Trim(oW.Impurities(incCtr).Component.Short_Name) = "H3BO3" Then
           sIonName = "Boron(B)"
         Else
           sIonName = oW.Impurities(incCtr).Component.C_Name
@@ -93,7 +93,7 @@ Partial Public Class frmNewMain
           ' For zh-CN the name comes from resources keyed by Short_Name, which overrides the
           ' ammonium renaming above.
           If Globalization.CultureInfo.CurrentCulture.Name = "zh-CN" Then
-            sIonName = rm.GetString(o.Impurities(incCtr).Component.Short_Name)
+            sIonName = rm.GetString(oW.Impurities(incCtr).Component.Short_Name)
           End If
         End If
 
@@ -123,16 +123,16 @@ Partial Public Class frmNewMain
           strEqConc = "N/A"
         End If
 
-        fCAfactor = o.Impurities(incCtr).Ion_Strength_Factor
+        fCAfactor = oW.Impurities(incCtr).Ion_Strength_Factor
 
         'Initialize for reading concentration factors in Ion Concentration grid
-        If o.Impurities(incCtr).CACO3_Factor <> 0 Then
-          strFactor = Format(o.Impurities(incCtr).CACO3_Factor, "#0.00")
+        If oW.Impurities(incCtr).CACO3_Factor <> 0 Then
+          strFactor = Format(oW.Impurities(incCtr).CACO3_Factor, "#0.00")
         Else
           strFactor = ""
         End If
 
-        dblARowTC = o.Impurities(incCtr).Balance_Conc.Value
+        dblARowTC = oW.Impurities(incCtr).Balance_Conc.Value
 
         IonT.AddRow(oW.Impurities(incCtr).Component.ID, sIonName.Trim, fCharge, 0, sMessage,
                     fDBValue, strppmCaCO3, strFactor, fMilliequivalentWeight, strEqConc,
@@ -221,6 +221,7 @@ DefaultHandler:
 
     Dim strConc As String
     Dim incCtr As Short
+    Dim iRow As Short
     Dim dblConc As Double, dblTotalConc As Double
 
     'Display the sum of the feed concentrations for
@@ -243,8 +244,11 @@ DefaultHandler:
         End If
       End If
 
-      ' Rows are matched to impurities by position, row 0 being impurity 1.
-      IonT.IonTable.Rows(incCtr - 1).Item("COL_TOTAL_CONC") = strConc
+      ' Rows are matched to data-entered impurities in order, row 0 being the first of them.
+      If oProject(cState.nCurrentCase).WaterFed.Impurities(incCtr).Component.DataEntry = ComponentType.DataEntered Then
+        IonT.IonTable.Rows(iRow).Item("COL_TOTAL_CONC") = strConc
+        iRow += 1
+      End If
     Next
 
     Return dblTotalConc
