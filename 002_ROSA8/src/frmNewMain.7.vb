@@ -456,7 +456,7 @@ ErrorHandler:
             Me.BackColor = Color.LightGray
             LogoPath = Application.StartupPath & "\LogoTransparent.png"
             ' Image.FromFile keeps the image file open while the image is in use.
-            picLogo.Image = Image.FromFile(LogoPath)
+            Call SetLogo(LogoPath)
             ToolStripStatusLabel1.ForeColor = NewColor
             ToolStripStatusLabel2.ForeColor = NewColor
             ToolStripStatusLabel3.ForeColor = NewColor
@@ -605,7 +605,7 @@ ErrorHandler:
             MyColor = Color.Black
             Me.BackColor = MyColor
             LogoPath = Application.StartupPath & "\LogoMainBlack.jpg"
-            picLogo.Image = Image.FromFile(LogoPath)
+            Call SetLogo(LogoPath)
             ToolStripStatusLabel1.ForeColor = Color.LightGray
             ToolStripStatusLabel2.ForeColor = Color.LightGray
             ToolStripStatusLabel3.ForeColor = Color.LightGray
@@ -718,6 +718,13 @@ ErrorHandler:
             TabControl1.TabPages(i).BackgroundImage = Nothing
             TabControl1.TabPages(i).BackColor = MyColor
         Next
+    End Sub
+
+    Private Sub SetLogo(ByVal sPath As String)
+        Dim oNew As Image = Image.FromFile(sPath)
+        Dim oOld As Image = picLogo.Image
+        picLogo.Image = oNew
+        If oOld IsNot Nothing Then oOld.Dispose()
     End Sub
 
     Private Sub SetHybridTooltip()
