@@ -140,6 +140,9 @@ Partial Public Class frmNewMain
         For i = 1 To CType(oProject(cState.nCurrentCase).WaterFeeds.Count, Short)
             Me.cboFeedNo.Items.Add(CStr(i))
         Next
+        If Me.cboFeedNo.Items.Count > 0 Then
+            Me.cboFeedNo.SelectedIndex = 0
+        End If
 
         ' The logo page is shown only if logo.html exists in the startup folder.
         sFile2Read = Application.StartupPath & "\logo.html"
@@ -152,8 +155,9 @@ Partial Public Class frmNewMain
 
         Exit Sub
 
-' Any error skips the remaining steps and is only logged.
+' Any error skips the remaining steps, clears bCaseChanging and is logged.
 ErrHandler:
+        bCaseChanging = False
         RosaMain.EH.LogError(Err, "frmMain:CaseChanged")
 
 
@@ -216,7 +220,7 @@ ErrHandler:
                 End If
 
                 ' When called from CaseChanged, cboFeedNo still holds the previous case's feed
-                ' list. It is rebuilt only after this method returns.
+                ' list. CaseChanged selects the first feed again after rebuilding it.
                 If Me.cboFeedNo.Items.Count > 0 Then
                     Me.cboFeedNo.SelectedIndex = 0
                 End If
@@ -348,7 +352,7 @@ ErrHandler:
         ' A feed index of 0 is treated as feed 1.
         If cState.nCurrentFeed = 0 Then cState.nCurrentFeed = 1
 
-        If oProject(cState.nCurrentCase).WaterFeeds.Count > 0 And oProject(cState.nCurrentCase).WaterFeeds.Count <= cState.nCurrentFeed Then
+        If oProject(cState.nCurrentCase).WaterFeeds.Count > 0 And cState.nCurrentFeed <= oProject(cState.nCurrentCase).WaterFeeds.Count Then
             oProject(cState.nCurrentCase).WaterFeeds.Item(CType(cState.nCurrentFeed, Object)).Water_Type = sWaterType
             oProject(cState.nCurrentCase).WaterFeeds.Item(CType(cState.nCurrentFeed, Object)).Water_Type_ID = CType(lSelectedWater, Integer)
         End If
