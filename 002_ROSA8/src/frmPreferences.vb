@@ -127,8 +127,13 @@ Public Class frmPreferences
             cboTempUnits.SelectedIndex = 1
         End If
 
-        ' Unit set IDs start at 1 and list positions at 0, so ID 3 selects position 2.
-        If IsNumeric(nUnitsID) Then cboUnits.SelectedIndex = nUnitsID - 1
+        ' Some unit sets may be left out of the list, so the item whose value equals the ID is selected.
+        Dim i As Integer
+        If IsNumeric(nUnitsID) Then
+            For i = 0 To cboUnits.Items.Count - 1
+                If CShort(cboUnits.Items(i).Value) = nUnitsID Then cboUnits.SelectedIndex = i
+            Next
+        End If
 
         Exit Sub
 
