@@ -17,6 +17,7 @@ Public Class frmReport
     Private m_sOverview As String
 
     Private Form2 As frmReport2
+    Private colForm2 As New List(Of frmReport2)
     Private bFormLoaded As Boolean
 
     Private Sub frmReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -41,6 +42,7 @@ Public Class frmReport
         ' Opens the overview path passed to the constructor in a separate window that does not
         ' block this one.
         Form2 = New frmReport2(m_sOverview)
+        colForm2.Add(Form2)
         Form2.Show()
 
     End Sub
@@ -57,11 +59,11 @@ Public Class frmReport
 
     Private Sub frmReport_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
-        ' Closes the overview window opened from this form so it does not stay open after its
+        ' Closes the overview windows opened from this form so they do not stay open after their
         ' report.
-        If Form2 Is Nothing = False Then
+        For Each Form2 In colForm2
             Form2.Close()
-        End If
+        Next
 
     End Sub
 
