@@ -38,9 +38,12 @@ Public Class frmRosaData
       Directory.CreateDirectory("ExportedComponents")
     End If
 
-    ' Set last because the DataSource assignments above raise SelectedIndexChanged. The handlers
-    ' ignore those events until every list and table exists.
+    ' Set only after the lists and tables exist because the DataSource assignments above raise
+    ' SelectedIndexChanged. The handlers ignore those events until then, so the ion selections
+    ' shown after loading are applied here.
     bFormLoaded = True
+    If ListBox2.SelectedIndex > -1 Then ListBox2_SelectedIndexChanged(ListBox2, EventArgs.Empty)
+    If ListBox3.SelectedIndex > -1 Then ListBox3_SelectedIndexChanged(ListBox3, EventArgs.Empty)
     Exit Sub
 ErrBlock:
     RosaMain.EH.LogError(Err, "frmRosaData_Load")
@@ -839,7 +842,8 @@ ErrBlock:
     On Error GoTo ErrBlock
     'get element data
     cmd = New OleDbCommand(SQL, conn)
-    cmd.Parameters.AddWithValue("@Element", sElement)
+    ' Stored names keep their leading "*"; the product file holds the name without it.
+    cmd.Parameters.AddWithValue("@Element", "*" & sElement)
     r = cmd.ExecuteReader()
     r.Read()
 
@@ -881,6 +885,8 @@ ErrBlock:
     doc.Save(sFileName)
     Return True
 ErrBlock:
+    If r IsNot Nothing Then r.Close()
+    If cmd IsNot Nothing Then cmd.Dispose()
     MessageBox.Show(Err.Description, "ExportProductFile", MessageBoxButtons.OK, MessageBoxIcon.Error)
     Return False
   End Function
