@@ -77,8 +77,8 @@ Public Class frmSpecs
             nMark = CShort(sLine.IndexOf(";"))
 
             ' Only fields that end in ";" are kept, and text after the last ";" is dropped. A ";"
-            ' at position 0 stops parsing at once.
-            Do While nMark > 0
+            ' at position 0 gives an empty field.
+            Do While nMark >= 0
                 saParse(j) = sLine.Substring(0, nMark)
                 sLine = sLine.Substring(nMark + 1)
                 j = CShort(j + 1)
