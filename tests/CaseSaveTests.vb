@@ -8,15 +8,23 @@ Public Class CaseSaveTests
 
     <Fact>
     Public Sub SavedCasesKeepTheirOwnTemperatureWaterTypeAndBalanceChemical()
-        ' case 1: water type, CaCl2 and 18 °C; case 2 is added as its copy and gets 30 °C
+        ' case 1: water type, CaCl2, 18 °C and a pressure drop of 3; case 2 is added as its copy
+        ' and gets 30 °C and 7.5
         EnterFeed()
         f.cboBalChem.SelectedIndex = f.cboBalChem.FindStringExact("CaCl2")
         f.txtFeedTemp.Text = "18"
         CallForm("UpdateFeedTemp")
+        ' text that is no number changes nothing
+        f.txtFeedTemp.Text = "abc"
+        CallForm("UpdateFeedTemp")
+        f.txtPD.Text = "3"
+        CallForm("UpdatePressureDrop")
         f.btnAddCase.PerformClick()
         Assert.Equal(1, f.cboWater.SelectedIndex)
         f.txtFeedTemp.Text = "30"
         CallForm("UpdateFeedTemp")
+        f.txtPD.Text = "7.5"
+        CallForm("UpdatePressureDrop")
 
         Dim sFile As String = Path.Combine(sOutDir, "cases.rosa")
         Assert.True(New clsSaveProject().SaveProject(Project(), sFile))
@@ -24,6 +32,8 @@ Public Class CaseSaveTests
 
         Assert.Equal(18.0, oOpened.Item("1").WaterFed.Temperature.Value, 6)
         Assert.Equal(30.0, oOpened.Item("2").WaterFed.Temperature.Value, 6)
+        Assert.Equal(3.0, oOpened.Item("1").RO_System.Passes(1).Stages("1").PressDropInPlumbing.Value, 6)
+        Assert.Equal(7.5, oOpened.Item("2").RO_System.Passes(1).Stages("1").PressDropInPlumbing.Value, 6)
         For Each sCase As String In {"1", "2"}
             Assert.Equal(Project().Item("1").WaterFed.Water_Type_ID, oOpened.Item(sCase).WaterFeeds(1).Water_Type_ID)
             Assert.Equal("CaCl2", oOpened.Item(sCase).Balance_Chem.RName)

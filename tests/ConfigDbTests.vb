@@ -41,6 +41,15 @@ Public Class ConfigDbTests
         Assert.Equal(6.894757, RosaMain.goRosa.ConvertUnit(2, cROSAMain.QtyType.PressureUnit, 100, 1, "test"), 6)
         Assert.Equal(100.0, RosaMain.goRosa.ConvertUnit(1, cROSAMain.QtyType.PressureUnit, 6.894757, 2, "test"), 6)
 
+        ' the element recovery limit of water type 1 is 0.19, also under a comma-decimal culture
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.Equal(0.19, RosaMain.goRosa.GetEleRecoveryLimitXML(0, 1, RosaMain.goConfigDB), 6)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+
         ' the data carry a date that has passed: every start shows the expiry notice and goes on
         Assert.NotEqual("", cState.sExpDate)
         Assert.True(DateTime.Now.CompareTo(cState.dtExpDate) > 0)

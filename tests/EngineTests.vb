@@ -143,4 +143,10 @@ Public Class EngineTests
         Assert.Equal(0.0, Flow(res, "4"))
         Assert.Equal(Flow(res, "3"), Flow(res, "5"), 6)
     End Sub
+
+    <Fact>
+    Public Sub SystemThatCantBeReadGivesBackItsError()
+        Dim colMsg = New RosaCalcEngine2.XMLEngine().RunSystem(New XmlDocument, New XmlDocument, Path.GetTempPath(), False, 0, 1, New Collection, False, 0, 0, 0, False, True)
+        Assert.Contains(colMsg.Cast(Of Object), Function(o) CStr(o).StartsWith("*Exception in XMLEngine:RunSystem"))
+    End Sub
 End Class

@@ -208,6 +208,10 @@ Public Class PassFlowTests
         f.rbCurrentPass1.PerformClick()
         f.txtFeedPress.Text = "100"
         CallForm("UpdateFeedPressure")
+        ' a pressure above 2000 psi is refused and the stage keeps 100
+        f.txtFeedPress.Text = "3000"
+        CallForm("UpdateFeedPressure")
+        Assert.Equal(100.0, CurrentCase().RO_System.Passes(1).Stages(1).BoosterPump.Pressure.Value)
 
         ClickTab(4)
 
