@@ -1,5 +1,5 @@
 ' Stand-in for C1 TrueDBGrid's ColEventArgs (namespace C1.Win.C1TrueDBGrid), the argument of the
-' AfterColUpdate event (handled in frmNewMain.10.vb, which reads ColIndex).
+' AfterColUpdate event (handled in frmNewMain.FeedwaterInputs.vb, which reads ColIndex).
 Public Class ColEventArgs
     Inherits EventArgs
 

@@ -1,6 +1,6 @@
 ' Stand-in for Dart PowerTCP Zip's Archive class (namespace Dart.PowerTCP.Zip), written on
 ' System.IO.Compression. Callers: ZipFile.vb (project files, configuration database: one XML entry
-' per archive) and frmNewMain.4.vb UnZip (sf.key, extracted into the program folder).
+' per archive) and frmNewMain.ScalingChecksAndLists.vb UnZip (sf.key, extracted into the program folder).
 ' Only the members those callers use.
 Imports System.IO
 Imports System.IO.Compression
