@@ -560,7 +560,7 @@ ErrHandler:
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Recovery = CokerCalcForm.dP1Rec
             ' Flux is zeroed, because flow and recovery are the values set here.
             oProject(cState.nCurrentCase).RO_System.Passes.Item(1).Ave_Flux.Value = 0.0#
-            'Bug #31: Reset p1f:bf ratio for 2 pass blend perm case
+            'Reset p1f:bf ratio for 2 pass blend perm case
             '         must be done before changeblendflow called
             ' The blend is set before the pass flows change, so ChangePassFlow keeps the calculator's figures.
             oProject(cState.nCurrentCase).RO_System.bBlendPermeate = CokerCalcForm.dBlendFlow > 0
