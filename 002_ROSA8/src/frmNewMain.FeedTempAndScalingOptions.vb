@@ -78,7 +78,7 @@ Partial Public Class frmNewMain
                                 Case Else
                                     ' 20061114, add rounding for intTyp=3, otherwise HCO3, CO3, Ca etc. with dblConc = 0.000009 to be recalcgrid_conc_combo and clccmbo twice.
                                     ' This is for processing on value = 0.00001, which is equivalent to 0.00000999898.
-                                    ' Fix Bug: Clear H3BO3 without ReCalConc results in Boron = -4.1381...E-08
+                                    ' Without it, clearing H3BO3 without ReCalConc results in Boron = -4.1381...E-08
                                     If Math.Round(dblConc, 2) = Math.Round(dblOldConc, 2) Then GoTo L0
                                     ' Changes that round to the same two decimals are ignored. For
                                     ' example, 0.004 against 0.001 both give 0.00, so the row is

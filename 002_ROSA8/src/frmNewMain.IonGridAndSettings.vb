@@ -275,7 +275,7 @@ DefaultHandler:
     Next i
 
     'The TDS should be > 0 and the HCO3 > 0 in order to continue.
-    'Defect 1070 - modify to ChkScaling function to be able to display the Guide to Scaling graph with ppm CaCO3 scaling unit
+    'ChkScaling is also able to display the Guide to Scaling graph with ppm CaCO3 scaling unit
     'after Reset All button was clicked.
     If totHco3 > 0 And IsNumeric(txtFeedTDS.Text) Then
       If CDbl(txtFeedTDS.Text) > 0 Then

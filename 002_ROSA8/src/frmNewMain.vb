@@ -173,7 +173,6 @@ Partial Public Class frmNewMain
 	Const CMD_SCALE_LSI As Short = 1
 	Const CMD_SCALE_IONEX As Short = 2
 
-	'Modifed for Bug fix 3456
 	Const COL_MAT_ID As Short = 0
 	''' <summary>
 	''' Feed-ion columns are zero-based and contiguous, from COL_MAT_ID (0) to COL_TOTAL_CONC (12).
@@ -236,14 +235,12 @@ Partial Public Class frmNewMain
 	'041311 to clear DT
 	Private bCancelBatch As Boolean
 
-	'Ticket 123
 	''' <summary>
 	''' Double fields start at 0.0. Read before anything is stored, this one gives zero, not an
 	''' earlier value.
 	''' </summary>
 	Private dRestoreOriginalTemp As Double
 
-	'ticket 602
 	Private dRestoreOriginalP1FeedFlow As Double
 	''' <summary>
 	''' These pass 1 and pass 2 values also start at 0.0. A read taken before they are stored
