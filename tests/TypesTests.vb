@@ -82,7 +82,7 @@ Public Class TypesTests
         Assert.Equal(7.8, o.Fed_Adjusted.pH, 6)
         Assert.Equal(0.0, o.AcidAdded.Value, 6)
         Assert.Equal(320.0, Conc(o.Fed_Rejected, "Ca"), 6)
-        Assert.True(CDbl(o.Fed_Rejected.Lsi) > CDbl(o.WaterFed.Lsi))
+        Assert.True(o.Fed_Rejected.Lsi > o.WaterFed.Lsi)
 
         ' acid to pH 6.8: bicarbonate turns into CO2, sulfate is added
         oFeed.CalcScaling("test", o, cROSAFeed.TypeScaling.pHonly, 25, 6.8, 0, 0, 0, "Na", "Cl", lErr, sErr, 20, 0.02, 1)
@@ -95,7 +95,7 @@ Public Class TypesTests
         ' a target concentrate LSI is met within the allowance; an unreachable one is an error
         oFeed.CalcScaling("test", o, cROSAFeed.TypeScaling.intLSI, 25, 0, 0.5, 0, 0, "Na", "Cl", lErr, sErr, 20, 0.01, 1)
         Assert.Equal(0, lErr)
-        Assert.InRange(CDbl(o.Fed_Rejected.Lsi), 0.49, 0.51)
+        Assert.InRange(o.Fed_Rejected.Lsi, 0.49, 0.51)
         Assert.True(o.Fed_Adjusted.pH < 7.8)
         oFeed.CalcScaling("test", o, cROSAFeed.TypeScaling.intLSI, 25, 0, 20, 0, 0, "Na", "Cl", lErr, sErr, 20, 0.01, 1)
         Assert.NotEqual(0, lErr)

@@ -296,7 +296,7 @@ PROC_ERR:
                     Case Else 'acid addition
                         oProj.ScalingType = TypScaling.AcidAddit
                 End Select
-                oProj.ScalingAcidWater = CType(gintScaleCalcOk, Short)
+                oProj.ScalingAcidWater = gintScaleCalcOk
             End If
 
             With oProj.Fed_Adjusted

@@ -79,7 +79,7 @@ Public Class cDrawing
 
         'UPGRADE_WARNING: Couldn't resolve default property of object oProject.RO_System.BlendPermeateFlow.Value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         'UPGRADE_WARNING: Couldn't resolve default property of object oProject.bBlendPermeate. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        If CDbl(oProject.RO_System.BlendPermeateFlow.Value) > 0 And oProject.RO_System.bBlendPermeate Then
+        If oProject.RO_System.BlendPermeateFlow.Value > 0 And oProject.RO_System.bBlendPermeate Then
             bBlending = True
         Else
             bBlending = False
@@ -347,7 +347,7 @@ ErrHandler:
         ' overwrites the member nTop; DrawSystem reads nTop1 and nLeft after this, not nTop.
         nTop = oFeedStream.Top - (tmpLabel.Height / 2)
         'UPGRADE_WARNING: Couldn't resolve default property of object oFeedStream.BackColor. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        FeedLabel = New cSmartLabel(sLabel, CShort(0), CShort(nTop), sTemp)
+        FeedLabel = New cSmartLabel(sLabel, CShort(0), nTop, sTemp)
         'UPGRADE_WARNING: Couldn't resolve default property of object cState.nColorScheme. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If cState.nColorScheme = 0 Then FeedLabel.ForeColor = System.Drawing.Color.Black
         P.Controls.Add(FeedLabel)

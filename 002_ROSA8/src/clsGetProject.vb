@@ -883,7 +883,7 @@ L0:
                 objChem.ID = GetMaxID(oEles) + 1
                 objChem.RName = DName
                 iSolectedID = objChem.ID
-                oEles.Add(objChem, CStr(""))
+                oEles.Add(objChem, "")
             End If
             GetDescID = iSolectedID
         End If

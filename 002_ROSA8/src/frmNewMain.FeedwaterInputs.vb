@@ -30,23 +30,23 @@ Partial Public Class frmNewMain
             ' Only the 18 impurity slots are scanned, matched by upper-case Short_Name. A slot
             ' whose name is not listed keeps its current concentration.
             For i = 1 To 18
-                strName = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Component.Short_Name
+                strName = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Component.Short_Name
                 Select Case strName
-                    Case "NH4" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dNH4
-                    Case "K" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dK
-                    Case "NA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dNa
-                    Case "MG" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dMg
-                    Case "CA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dCa
-                    Case "SR" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dSr
-                    Case "BA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dBa
-                    Case "CO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dCO3
-                    Case "HCO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dHCO3
-                    Case "NO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dNO3
-                    Case "CL" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dCl
-                    Case "F" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dF
-                    Case "SO4" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dSO4
-                    Case "SIO2" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dSiO2
-                    Case "H3BO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value = cWaterProfile.dH3BO3
+                    Case "NH4" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dNH4
+                    Case "K" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dK
+                    Case "NA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dNa
+                    Case "MG" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dMg
+                    Case "CA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dCa
+                    Case "SR" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dSr
+                    Case "BA" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dBa
+                    Case "CO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dCO3
+                    Case "HCO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dHCO3
+                    Case "NO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dNO3
+                    Case "CL" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dCl
+                    Case "F" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dF
+                    Case "SO4" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dSO4
+                    Case "SIO2" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dSiO2
+                    Case "H3BO3" : oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dH3BO3
                 End Select
             Next i
             ' Unit index 1 uses the Celsius value. The profile keeps both units, so no conversion
@@ -104,23 +104,23 @@ Partial Public Class frmNewMain
         Dim i As Short
         Dim strName As String
         For i = 1 To 18
-            strName = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Component.Short_Name
+            strName = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Component.Short_Name
             Select Case strName
-                Case "NH4" : cWaterProfile.dNH4 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "K" : cWaterProfile.dK = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "NA" : cWaterProfile.dNa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "MG" : cWaterProfile.dMg = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "CA" : cWaterProfile.dCa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "SR" : cWaterProfile.dSr = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "BA" : cWaterProfile.dBa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "CO3" : cWaterProfile.dCO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "HCO3" : cWaterProfile.dHCO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "NO3" : cWaterProfile.dNO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "CL" : cWaterProfile.dCl = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "F" : cWaterProfile.dF = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "SO4" : cWaterProfile.dSO4 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "SIO2" : cWaterProfile.dSiO2 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
-                Case "H3BO3" : cWaterProfile.dH3BO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(CShort(i)).Concentration.Value
+                Case "NH4" : cWaterProfile.dNH4 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "K" : cWaterProfile.dK = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "NA" : cWaterProfile.dNa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "MG" : cWaterProfile.dMg = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "CA" : cWaterProfile.dCa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "SR" : cWaterProfile.dSr = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "BA" : cWaterProfile.dBa = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "CO3" : cWaterProfile.dCO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "HCO3" : cWaterProfile.dHCO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "NO3" : cWaterProfile.dNO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "CL" : cWaterProfile.dCl = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "F" : cWaterProfile.dF = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "SO4" : cWaterProfile.dSO4 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "SIO2" : cWaterProfile.dSiO2 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "H3BO3" : cWaterProfile.dH3BO3 = oProject.Cases(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
             End Select
         Next i
 

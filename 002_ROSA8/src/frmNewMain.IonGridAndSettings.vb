@@ -315,12 +315,11 @@ DefaultHandler:
         'This amount will be in the current concentration unit.
         fConc = o.Impurities(incCtr).Concentration.Value
         If o.Impurities(incCtr).Component.Short_Name = "H3BO3" Then
-          fConc = CSng(fConc)
           sIon2H3BO3 = o.fdSoluteIndex("H2BO3")
           If sIon2H3BO3 > 0 Then
             ' Both borate species are scaled by the same factor and summed into this one row, so
             ' the H2BO3 amount shows up here rather than on its own line.
-            fConc = CSng(fConc * CDbl(0.17483422286915737) + o.Impurities(sIon2H3BO3).Concentration.Value * 0.17483422286915737)
+            fConc = CSng(fConc * 0.17483422286915737 + o.Impurities(sIon2H3BO3).Concentration.Value * 0.17483422286915737)
           End If
         End If
 

@@ -519,7 +519,7 @@ six:            End If
                 If cState.nCurrentPass = 2 Then
                     FillElementTypes(1, "frmMain:DisplayPassData (seawater special)")
                 Else
-                    FillElementTypes(CShort(iWaterType), "frmMain:DisplayPassData (seawater special)")
+                    FillElementTypes(iWaterType, "frmMain:DisplayPassData (seawater special)")
                 End If
             End If
         End If
