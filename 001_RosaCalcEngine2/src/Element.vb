@@ -154,13 +154,13 @@ Public Class Element
             Permeate.flow = 0
             ' The concentrate gets the whole feed, including the bypass part.
             Concentrate.copy_from(Feed, "Element.perform_calcs")
-            perform_calculations = 3
+            perform_calculations = ERRORCODE_NO_PERMEATE_STREAM
             Exit Function
         End If
         If CurFeed.flow <= 0 Then
             Permeate.flow = 0
             Concentrate.flow = 0
-            perform_calculations = 4
+            perform_calculations = ERRORCODE_NO_CONCENTRATE_STREAM
             Exit Function
         End If
 
@@ -175,7 +175,7 @@ Public Class Element
             EH.colMsg.Add("FeedTDS > 1000000")
             Permeate.flow = 0
             Concentrate.copy_from(Feed, "Element.perform_calcs")
-            perform_calculations = 3
+            perform_calculations = ERRORCODE_NO_PERMEATE_STREAM
             Exit Function
         End If
 
@@ -637,7 +637,7 @@ Public Class Element
         End If
 
         'return code
-        perform_calculations = 0
+        perform_calculations = ERRORCODE_NONE
 
         ' Bail out when permeate exceeds about 95.2% of the feed, for example feed 10 and permeate
         ' 9.6, since 9.6 × 1.05 = 10.08 > 10. All flow then goes to permeate, the concentrate is
@@ -645,7 +645,7 @@ Public Class Element
         If CurFeed.flow < (Permeate.flow * 1.05) Then
             Permeate.copy_from(CurFeed, "Element.perform_calcs")
             Concentrate.copy_from(bypass_stream, "Element.perform_calcs")
-            perform_calculations = 4
+            perform_calculations = ERRORCODE_NO_CONCENTRATE_STREAM
             If Not BasRosaCal.bReadOnly Then
                 PrintLine(LogFile, " *Bailed out of Element at permeate flow test [feed.flow(" & CurFeed.flow.ToString("0.00") & ") < perm.flow(" & Permeate.flow.ToString("0.00") & ") * 1.05]")
                 PrintLine(LogFile, " (This means that we have run out of water and pressure is too high.) " & "Permeate.flow=" & Permeate.flow)

@@ -184,14 +184,14 @@ Public Class Pressure_Vessel
         If bPermeateSplit And sCurrentStage = "P1 S2" Then ResetConstructionData(1)
 
         'Check for delta crossfow, flowrate, and concentration convergence
-        If ReturnError <> 0 Then
+        If ReturnError <> ERRORCODE_NONE Then
             ' Code 3: nothing permeates and the whole feed leaves as concentrate. Code 4: the
             ' whole feed is counted as permeate and concentrate is zero.
-            If ReturnError = 3 Then
+            If ReturnError = ERRORCODE_NO_PERMEATE_STREAM Then
                 'delta crossflow limit reached
                 mvarPermeate_Stream.flow = 0
                 mvarConcentrate_Stream.flow = mvarFeed_Stream.flow
-            ElseIf ReturnError = 4 Then
+            ElseIf ReturnError = ERRORCODE_NO_CONCENTRATE_STREAM Then
                 'Cp pressure limit reached break out of PermCalc loop
                 mvarPermeate_Stream.flow = mvarFeed_Stream.flow
                 mvarConcentrate_Stream.flow = 0
@@ -228,11 +228,11 @@ Public Class Pressure_Vessel
             If bPermeateSplit And nElementWhichSplitOccurs = curElement And sCurrentStage = "P1 S1" Then ResetConstructionData(curElement)
 
             'Check for delta crossfow, flowrate, and concentration convergence
-            If Not ReturnError = 0 And Not ReturnError = 3 And Not ReturnError = 4 Then
+            If Not ReturnError = ERRORCODE_NONE And Not ReturnError = ERRORCODE_NO_PERMEATE_STREAM And Not ReturnError = ERRORCODE_NO_CONCENTRATE_STREAM Then
                 Err2 = ReturnError
 
                 'errors 3 and 4 are not returned here
-                If Not ReturnError = 3 And Not ReturnError = 4 Then
+                If Not ReturnError = ERRORCODE_NO_PERMEATE_STREAM And Not ReturnError = ERRORCODE_NO_CONCENTRATE_STREAM Then
                     perform_calculations = Err2
                     Exit Function
                 End If
@@ -255,7 +255,7 @@ Public Class Pressure_Vessel
         'The final concentrate for the stage or pressure vessel comes from Concentrate of the final element
         mvarConcentrate_Stream = mvarElement.Item(Element.Count).Concentrate_Stream
 
-        perform_calculations = 0   'converge
+        perform_calculations = ERRORCODE_NONE   'converge
         Exit Function
 
 HandlePerformCalculationsException:

@@ -164,7 +164,7 @@ Public Class Stage
             mvarPermeate_Stream.flow = 0
             mvarConcentrate_Stream.flow = 0
             calcs_performed = True
-            perform_calculations = 2
+            perform_calculations = ERRORCODE_NO_FEED_STREAM
             Exit Function
         End If
         ' Copy the whole feed first, then overwrite flow and pressure, because copy_from would
@@ -186,13 +186,13 @@ Public Class Stage
         mvarPressure_Vessel.Feed_Stream.Pressure = mvarFeed_Stream.Pressure + mvarBooster_Pump_Pressure - mvarPressure_Drop_In_Plumbing
         mvarPressure_Vessel.Permeate_Stream.Pressure = mvarPermeate_Backpressure
         L = mvarPressure_Vessel.perform_calculations(ComplexCalc)
-        If L <> 0 Then
+        If L <> ERRORCODE_NONE Then
             ' Code 3 sends all feed to concentrate and code 4 sends all feed to permeate. Other
             ' nonzero codes leave the output streams unchanged.
-            If L = 3 Then
+            If L = ERRORCODE_NO_PERMEATE_STREAM Then
                 mvarPermeate_Stream.flow = 0
                 mvarConcentrate_Stream.copy_from(mvarFeed_Stream, "Stage.perform_calcs_B")
-            ElseIf L = 4 Then
+            ElseIf L = ERRORCODE_NO_CONCENTRATE_STREAM Then
                 mvarPermeate_Stream.copy_from(mvarFeed_Stream, "Stage.perform_calcs_C")
                 mvarConcentrate_Stream.flow = 0
             End If
@@ -206,7 +206,7 @@ Public Class Stage
         mvarPermeate_Stream.flow = mvarPressure_Vessel.Permeate_Stream.flow * mvarNumber_of_Pressure_Vessels
         mvarConcentrate_Stream.copy_from(mvarPressure_Vessel.Concentrate_Stream, "Stage.perform_calcs_E")
         mvarConcentrate_Stream.flow = mvarPressure_Vessel.Concentrate_Stream.flow * mvarNumber_of_Pressure_Vessels
-        perform_calculations = 0
+        perform_calculations = ERRORCODE_NONE
         calcs_performed = True
         Exit Function
 ' After an error the function returns -1, and calcs_performed is not set.
