@@ -85,9 +85,9 @@ Partial Public Class frmNewMain
         oProject(cState.nCurrentCase).ScalingRecovery = oProject(cState.nCurrentCase).RO_System.Passes(CType(1, Object)).Recovery
 
 
-        ' Tab 2 is not left open for a case that does not enter ions.
-        If TabControl1.SelectedIndex = 2 And oProject(cState.nCurrentCase).EnterIons = False Then
-            TabControl1.SelectedIndex = 1
+        ' The scaling tab is not left open for a case that does not enter ions.
+        If TabControl1.SelectedIndex = m_Tab.Scaling And oProject(cState.nCurrentCase).EnterIons = False Then
+            TabControl1.SelectedIndex = m_Tab.feed
         End If
 
         ' Status text is set only for en-US and zh-CN, e.g. "Case 2 of 5". Other cultures get an

@@ -371,7 +371,7 @@ ErrHandler:
         'Cleans old degasser data from project file
         If rbNoDegas.Checked = True Then
             txtPctDegas.Enabled = False
-            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 0
+            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_NODEGAS
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0.0#
             cState.bDraw = True
             DrawConfiguration("rbNoDegas_CheckedChanged")
@@ -388,7 +388,7 @@ ErrHandler:
             ' The shared input box is moved next to whichever degas option is checked.
             txtPctDegas.Top = rbPctCarbonRem.Top - 4
 
-            If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption <> 1 Then
+            If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption <> MCC_OPT_PCT_C_REMOVAL Then
                 txtPctDegas.Text = sNone
                 oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0.0#
             End If
@@ -396,7 +396,7 @@ ErrHandler:
             If m_DegasTip Is Nothing Then m_DegasTip = New ToolTip()
             tip = m_DegasTip
             tip.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
-            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 1
+            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_PCT_C_REMOVAL
 
         End If
         ' CheckedChanged also fires when this button is unchecked, so the redraw runs on both
@@ -425,7 +425,7 @@ ErrHandler:
 
             ' When switching from another option, the stored value is cleared. A percentage must
             ' not be read as a CO2 pressure.
-            If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption <> 2 Then
+            If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption <> MCC_OPT_PCT_AIR_EQUI Then
                 txtPctDegas.Text = sNone
                 oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0.0#
             End If
@@ -434,7 +434,7 @@ ErrHandler:
             tip = m_DegasTip
             tip.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
 
-            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 2
+            oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_PCT_AIR_EQUI
 
         End If
         cState.bDraw = True
@@ -485,7 +485,7 @@ ErrHandler:
                 txtPctDegas.Text = Format(CDbl(sMessageText), "0.00")
                 ' Option 1 stores a fraction, for example 45 becomes 0.45. Option 2 stores the
                 ' number as typed.
-                If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 1 Then
+                If oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_PCT_C_REMOVAL Then
                     oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = d / 100.0#
                 Else
                     oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = d

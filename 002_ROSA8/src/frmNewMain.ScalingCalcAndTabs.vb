@@ -331,10 +331,10 @@ ERROR_HANDLER:
 
         Select Case Me.TabControl1.SelectedIndex
 
-            Case 1
+            Case m_Tab.feed
                 Call UpdateTemperatures("FeedTabClicked")
 
-            Case 2 ' Scaling
+            Case m_Tab.Scaling
                 Me.txtScalingRecovery.Focus()
                 ' The temperature is editable here only with a single feed stream. With more
                 ' streams it is read-only and a tooltip explains why.
@@ -347,7 +347,7 @@ ERROR_HANDLER:
                 End If
                 Call Scaling(True, "Scaling Tab_Click")
 
-            Case 3 ' Configuration
+            Case m_Tab.Cnfg
                 Call UpdateTemperatures("tab_click")  ' Set the configuration option setting on the form
                 ' The pass option buttons are set from cState, which keeps the display in line
                 ' with the model.
