@@ -523,12 +523,6 @@ modError:
                         o.Stages.Item(CStr(i)).Permeate_Destination_Idx = c.ID
                         o.Stages.Item(CStr(i)).permeate_destination_type = 300
 
-                        If NumStage > 1 Then
-                            'Stage permeate attaches to Feed1 of this convergence
-                            o.Stages.Item(CStr(i)).Permeate_Destination_Idx = c.ID
-                            o.Stages.Item(CStr(i)).permeate_destination_type = 300
-                        End If
-
 
                         If i > 1 Then
 
