@@ -664,8 +664,8 @@ handler:
                 nBoron = 0.0
 
                 For Each objImpurity In Pass1Con.permeate_stream.Impurities
-                    ' The same stream as pass 1's permeate, so NH4 is reported with free NH3 added too.
-                    c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
+                    ' The same stream as pass 1's permeate, so NH4 is reported as there.
+                    c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(ReportedConc(objImpurity), "#####0.00"))
                     If objImpurity.Component.Short_Name = "H3BO3" Then
                         nBoron += objImpurity.Concentration.Value / 61.83
                     End If
@@ -868,8 +868,7 @@ handler:
             nBoron = 0.0
 
             For Each objImpurity In objPass.permeate_stream.Impurities
-                ' Pass permeate NH4 is reported with free NH3 added.
-                c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
+                c.SetAttribute(objImpurity.Component.Short_Name, FormatThis(ReportedConc(objImpurity), "#####0.00"))
                 If objImpurity.Component.Short_Name = "H3BO3" Then
                     nBoron += objImpurity.Concentration.Value / 61.83
                 End If
@@ -1125,6 +1124,15 @@ handler:
             Case Else
                 FormatThis = "NaN"
         End Select
+    End Function
+
+    ''' <summary>
+    ''' A solute's concentration as the report shows it: NH4 with the free NH3 added. The stream
+    ''' itself is not changed.
+    ''' </summary>
+    Private Function ReportedConc(ByVal objImpurity As cSolute) As Double
+        ReportedConc = objImpurity.Concentration.Value
+        If objImpurity.Component.Short_Name = "NH4" Then ReportedConc += cAmmonium.FreeNH3
     End Function
 
 
@@ -1421,8 +1429,7 @@ handler:
         End If
         nBoron = 0.0
         For Each objImpurity In objStream.Impurities
-            ' The free NH3 is added to the NH4 value that is written.
-            objElement.SetAttribute(objImpurity.Component.Short_Name, FormatThis(objImpurity.Concentration.Value + If(objImpurity.Component.Short_Name = "NH4", cAmmonium.FreeNH3, 0.0), "#####0.00"))
+            objElement.SetAttribute(objImpurity.Component.Short_Name, FormatThis(ReportedConc(objImpurity), "#####0.00"))
             If objImpurity.Component.Short_Name = "H3BO3" Then
                 nBoron += objImpurity.Concentration.Value / 61.83
             End If
