@@ -201,9 +201,6 @@ L0:
                         objProjectItem.PressureDrop.Value = objProjectItem.PressureDrop.Value * cState.dPSItoBAR
                     End If
                 End If
-                ' GetPassStages reads this field after the case loop has finished; GetPassData
-                ' sets it again to each case's own pressure drop before loading stages.
-                dPd = objProjectItem.PressureDrop.Value
                 objProjectItem.PressureDrop.Unit_Index = objProject.Press_Unit_Idx
                 objProjectItem.PressureDrop.Unit = objProject.sPressUnit
                 If Not oNode.SelectSingleNode("Hysteresis") Is Nothing Then
@@ -567,6 +564,7 @@ L0:
                     oPass.PermeateSplitFlow.Unit_Index = nFlowUnitIndex
 
                     ' Stages are loaded before the pass is added under the key of its pass number.
+                    ' GetPassStages reads this case's own pressure drop from dPd.
                     dPd = objProjectItem.PressureDrop.Value
                     Call GetPassStages(lngProjectID, objProjectItem.ItemNum, oPass)
                     objProjectItem.RO_System.Passes.Add(oPass, CStr(lPassNum))
