@@ -380,7 +380,6 @@ ErrHandler:
 
 
     Private Sub rbPctCarbonRem_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbPctCarbonRem.CheckedChanged
-        Dim tip As System.Windows.Forms.ToolTip
         On Error GoTo ErrHandler
         If bFormLoaded = False Then Exit Sub
         If rbPctCarbonRem.Checked = True Then
@@ -394,8 +393,7 @@ ErrHandler:
             End If
 
             If m_DegasTip Is Nothing Then m_DegasTip = New ToolTip()
-            tip = m_DegasTip
-            tip.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
+            m_DegasTip.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_PCT_C_REMOVAL
 
         End If
@@ -412,7 +410,6 @@ ErrHandler:
 
 
     Private Sub rbCO2Press_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbCO2Press.CheckedChanged
-        Dim tip As System.Windows.Forms.ToolTip
 
         If bFormLoaded = False Then Exit Sub
 
@@ -431,8 +428,7 @@ ErrHandler:
             End If
 
             If m_DegasTip Is Nothing Then m_DegasTip = New ToolTip()
-            tip = m_DegasTip
-            tip.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
+            m_DegasTip.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
 
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = MCC_OPT_PCT_AIR_EQUI
 
