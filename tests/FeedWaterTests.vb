@@ -171,6 +171,9 @@ Public Class FeedWaterTests
         ' the next vessel count goes to pass 1
         f.txtNumPV.Text = "3"
         Assert.Equal(3, CurrentCase().RO_System.Passes(1).Stages("1").Num_PVs)
+        ' a count of zero changes the drawing no more than the stage
+        f.txtNumPV.Text = "0"
+        Assert.Equal(3, CType(CallForm("GetCurrentSmartStage"), cSmartStage).nPVs)
         Assert.Equal(0, RosaMain.EH.colMsg.Count)
     End Sub
 

@@ -277,11 +277,12 @@ PROC_ERR:
         On Error GoTo PROC_ERR
         s = Me.txtNumPV.Text
         Dim iValue As Integer = CInt(s)
-        ' Zero or negative counts skip the model and flux update. The drawing and the hybrid
-        ' stages below still take iValue.
+        ' Zero or negative counts change nothing: not the model, the drawing or the hybrid stages.
         If iValue > 0 Then
             AddRemovePVs(cState.nCurrentPass, cState.nCurrentStage, iValue)
             CalcPassFlux(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass), True, "txtNumPV")
+        Else
+            Exit Sub
         End If
 
         Dim stage As cSmartStage
