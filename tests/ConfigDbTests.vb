@@ -36,6 +36,10 @@ Public Class ConfigDbTests
         Assert.Equal("GEN-8040", oEle.Ele_Type)
         Assert.Equal(37.16, oEle.Effective_Surface_Area.Value, 6)
         Assert.Equal(0.0003555, oEle.Hydraulic_Diameter.Value, 9)
+        ' a system with no pass gets its first pass
+        Dim oSys As New cROSASys
+        Assert.True(RosaMain.AddPass2System(oSys, sProd) = "")
+        Assert.Equal(1, oSys.Passes.Count)
 
         ' 100 psig is 6.894757 bar; and back
         Assert.Equal(6.894757, RosaMain.goRosa.ConvertUnit(2, cROSAMain.QtyType.PressureUnit, 100, 1, "test"), 6)

@@ -514,11 +514,12 @@ Errhand:
         Call AddStage2Pass(newPass, strProdName)
 
         'Update element elevation pressure
-        newPass.Stages.Item(1).PressDropInPlumbing.Value = goRosa.ConvertUnit(oSys.Passes.Item(iNumPasses).ExitPressure.Unit_Index, cROSAMain.QtyType.PressureUnit, 5, 1, "AddPass2System")
+        newPass.Stages.Item(1).PressDropInPlumbing.Value = goRosa.ConvertUnit(newPass.ExitPressure.Unit_Index, cROSAMain.QtyType.PressureUnit, 5, 1, "AddPass2System")
         ' Together with the line above, the plumbing pressure drop is 5 in pressure unit index 1.
-        ' It is converted to, and labelled with, the exit pressure unit of the last existing pass.
-        newPass.Stages.Item(1).PressDropInPlumbing.Unit_Index = oSys.Passes.Item(iNumPasses).ExitPressure.Unit_Index
-        newPass.Stages.Item(1).PressDropInPlumbing.Unit = oSys.Passes.Item(iNumPasses).ExitPressure.Unit
+        ' It is converted to, and labelled with, the new pass's exit pressure unit, which is that of
+        ' the last existing pass when there is one.
+        newPass.Stages.Item(1).PressDropInPlumbing.Unit_Index = newPass.ExitPressure.Unit_Index
+        newPass.Stages.Item(1).PressDropInPlumbing.Unit = newPass.ExitPressure.Unit
 
         ' The pass fouling factor comes from the membrane of the single element just added.
         newPass.fouling_factor = newPass.Stages.Item(1).PressureVessels.Item(1).Elements.Item(1).Membrane.fouling_factor
