@@ -12,6 +12,11 @@ Public Class MainFormTests
         Assert.Equal("Ready...", f.ToolStripStatusLabel3.Text)
         Assert.True(f.cboWater.Items.Count > 1)
         Assert.True(f.cboElements.Items.Count > 0)
+        ' with no report language the warning comes at one paint, not at every one
+        clsAppRegistry.SetReportLanguage("")
+        f.Refresh()
+        f.Refresh()
+        Assert.Equal(1, sCaptions.Where(Function(s) s = "Language Setting").Count)
     End Sub
 
     <Fact>

@@ -242,12 +242,14 @@ Err_Handler:
         ToolStripStatusLabel3.Text = "Errors occurred in startup. See log file if available."
     End Sub
     ''' <summary>
-    ''' This runs on every repaint, so the warning appears again each time the form paints until a
-    ''' report language is set.
+    ''' This runs on every repaint; the warning is shown at the first paint without a report
+    ''' language, and not again, so the Options menu can be reached.
     ''' </summary>
     Private Sub frmNewMain_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+        Static bLanguageWarned As Boolean
         Dim repo_lang As String = clsAppRegistry.GetReportLanguage()
-        If repo_lang = "" Then
+        If repo_lang = "" And Not bLanguageWarned Then
+            bLanguageWarned = True
             Dim message As String = "Your report language is not set. Please invoke the User Data settings form from the Options menu and select a report language."
             Dim caption As String = "Language Setting"
 
