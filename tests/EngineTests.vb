@@ -148,5 +148,8 @@ Public Class EngineTests
     Public Sub SystemThatCantBeReadGivesBackItsError()
         Dim colMsg = New RosaCalcEngine2.XMLEngine().RunSystem(New XmlDocument, New XmlDocument, Path.GetTempPath(), False, 0, 1, New Collection, False, 0, 0, 0, False, True)
         Assert.Contains(colMsg.Cast(Of Object), Function(o) CStr(o).StartsWith("*Exception in XMLEngine:RunSystem"))
+        ' a vessel that holds no element is an error, not a converged stage
+        Dim res = Run(SystemXml(3, "2", "3", StageXml("P1 S1", "1", "2", "3", 4, FixedPump).Replace("<element elementConstruction=""E"" membrane=""M""/>", "")))
+        Assert.EndsWith("err: -1", res.DocumentElement.GetAttribute("Name"))
     End Sub
 End Class

@@ -260,7 +260,7 @@ Public Class Pressure_Vessel
 
 HandlePerformCalculationsException:
         EH.colMsg.Add("*Exception in Pressure_Vessel:perform_calculations: " & Err.Description)
-        perform_calculations = Err2
+        perform_calculations = -1
 
     End Function
     'These pressure drops are for the permeate stream and only need to be calculated after the permeate stream
