@@ -1336,7 +1336,6 @@ Module modSpreadControl
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).ForeColor = Color.Black
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Formula = "B57*B58"
             fpSpread1.Sheets(0).Cells(nRow, nCol + 1).CellType = CurrType
-            fpSpread1.Sheets(0).Cells(nRow, nCol + 1).Value = 1000
 
             nRow = 59
             nCol = 0
